@@ -1,0 +1,1383 @@
+Option Strict Off
+Option Explicit On
+
+Imports QTMEXC10
+Namespace Global.DataAccess
+Partial Public Class Database
+    '****************************************************************************
+    '*  QS-Daten                                                                *
+    '****************************************************************************
+    Public Shared strCONFIL As String
+    ''' <summary>
+    ''' strCONLOC and the other strCON fields are Shared, so there is one value per process. Setting
+    ''' one through any Database instance changes it for every other instance, including instances
+    ''' created later. Until code assigns them, each holds Nothing.
+    ''' </summary>
+    Public Shared strCONLOC As String
+    Public Shared strCONMES As String
+    Public Shared strCONTMP As String
+    Public Shared strCONPWD As String
+    Public Shared strABC As String
+    ''' <summary>
+    ''' FileConnection, MessageConnection and conTMP are instance fields declared without New. In a
+    ''' fresh Database each is Nothing until code assigns a connection, so opening one or attaching
+    ''' a command to it before that raises a NullReferenceException. Every instance keeps its own
+    ''' three references.
+    ''' </summary>
+    Public FileConnection As OleDb.OleDbConnection
+    Public MessageConnection As OleDb.OleDbConnection
+    Public conTMP As OleDb.OleDbConnection
+    ''' <summary>
+    ''' LocalConnection is Shared and built when the class is first used, so every Database instance
+    ''' works on the same OleDbConnection object. Open, Close and ConnectionString changes made
+    ''' through one instance are seen by all. It is created without a connection string, so one must
+    ''' be assigned before Open. Calling Open while it is already open throws
+    ''' InvalidOperationException.
+    ''' </summary>
+    Public Shared LocalConnection As New OleDb.OleDbConnection
+    ''' <summary>
+    ''' Dim at class level declares a Private instance field. strCFGPATH and strZTWERT are reachable
+    ''' only from members of Database, which includes its other partial files, and they start as
+    ''' Nothing.
+    ''' </summary>
+    Dim strCFGPATH As String
+    Dim strZTWERT As String
+    '****************************************************************************
+    '*  MES-Daten                                                               *
+    '****************************************************************************
+    Private _messageCommand As OleDb.OleDbCommand
+    Private _messageAdapter As OleDb.OleDbDataAdapter
+    Private _mesTable As DataTable
+    ''' <summary>
+    ''' A DataRow reference stays bound to the table it came from. If _mesTable is later replaced by
+    ''' a new DataTable, _mesRow still points at a row of the old table until it is assigned again.
+    ''' </summary>
+    Private _mesRow As DataRow
+    '** Tabellenfelder **
+    Public tMESOBJ As String
+    ''' <summary>
+    ''' These are String fields, while the object numbers elsewhere in this class (CaptionObject,
+    ''' ObjectNumber, ServiceObjectNumber) are Long. Under Option Strict Off, comparing a String
+    ''' with a Long converts the text to a number and throws InvalidCastException when the text is
+    ''' alphabetic.
+    ''' </summary>
+    Public tMESNR As String
+    Public tMESTYP As String
+    Public tMESHED As String
+    Public tMESTX As String
+    ''' <summary>
+    ''' The eight Boolean fields here are separate and default to False. A new instance reports
+    ''' every one as False until a record is copied in, and nothing in these declarations stops
+    ''' several of them being True together.
+    ''' </summary>
+    Public tMESYES As Boolean
+    Public tMESNO As Boolean
+    Public tMESCAN As Boolean
+    Public tMESOK As Boolean
+    Public tMESSFY As Boolean
+    Public tMESSFN As Boolean
+    Public tMESSFC As Boolean
+    Public tMESSFO As Boolean
+    ''' <summary>
+    ''' tMESSEC is an Integer and starts at 0 until it is assigned.
+    ''' </summary>
+    Public tMESSEC As Integer
+
+    '****************************************************************************
+    '*  CAPT-Daten                                                              *
+    '****************************************************************************
+    Private _captionCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The caption set is also Private, so only members of Database can run its command or read its
+    ''' row.
+    ''' </summary>
+    Private _captionAdapter As OleDb.OleDbDataAdapter
+    Private _captionTable As DataTable
+    Private _captionRow As DataRow
+
+    '** Tabellenfelder **
+    Public CaptionObject As Long        'Objekt
+    Public tCANR As Integer             'LfdNr.
+    Public tCALNG As String             'Sprache
+    Public CaptionHelp As String        'Hilfstext
+    Public tCACAP As String             'Caption-Text
+
+    '****************************************************************************
+    '*  LAND-Daten                                                              *
+    '****************************************************************************
+    Public CountryCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' From here on most areas declare their command, adapter, table and row as Public. Any caller
+    ''' can replace CountryTable or CountryRow, so code that reads them cannot assume they still
+    ''' hold what was last loaded into them.
+    ''' </summary>
+    Public CountryAdapter As OleDb.OleDbDataAdapter
+    Public CountryTable As DataTable
+    Public CountryRow As DataRow
+
+    '** Tabellenfelder **
+    Public tLDLAND As String            'Länderkürzel
+    Public CountryCode As String        'Kurzbez.
+    ''' <summary>
+    ''' CountrySequence is Long, while CalendarWeekSequence further down is Integer. Moving a
+    ''' sequence value between the two is a narrowing conversion.
+    ''' </summary>
+    Public CountrySequence As Long      'LfdNr.
+
+    '****************************************************************************
+    '*  BLAND-Daten                                                             *
+    '****************************************************************************
+    Public BundeslandCommand As OleDb.OleDbCommand
+    Public BundeslandAdapter As OleDb.OleDbDataAdapter
+    Public BundeslandTable As DataTable
+    ''' <summary>
+    ''' StateRow is the row field of the Bundesland set, even though its name differs from
+    ''' BundeslandCommand, BundeslandAdapter and BundeslandTable.
+    ''' </summary>
+    Public StateRow As DataRow
+
+    '** Tabellenfelder **
+    Public StateCode As String          'Kurzbez.
+    Public tBLBEZ As String             'Bezeichnung
+
+    '****************************************************************************
+    '*  MEN-Daten                                                              *
+    '****************************************************************************
+    Public MenuCommand As OleDb.OleDbCommand
+    Public MenuAdapter As OleDb.OleDbDataAdapter
+    Public MenuTable As DataTable
+    Public MenuRow As DataRow
+
+    '** Tabellenfelder **
+    Public tMENNR As Integer
+    ''' <summary>
+    ''' tMENNR is an Integer and tMENOBJ a String. Matching tMENOBJ against the Long ObjectNumber
+    ''' needs a conversion, which throws InvalidCastException on non-numeric text.
+    ''' </summary>
+    Public tMENLNG As String
+    Public tMENPKT As String
+    Public tMENTXT As String
+    Public tMENOBJ As String
+
+    '****************************************************************************
+    '*  OBJ-Daten                                                           *
+    '****************************************************************************
+    '** Tabellenfelder **
+    Public ObjectCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The object area has one command, adapter, table and row and no second detail set.
+    ''' </summary>
+    Public ObjectAdapter As OleDb.OleDbDataAdapter
+    Public ObjectTable As DataTable
+    Public ObjectRow As DataRow
+
+    ''' <summary>
+    ''' ObjectNumber is Long, the same type as CaptionObject and ServiceObjectNumber, so these can
+    ''' be compared with each other without conversion.
+    ''' </summary>
+    Public ObjectNumber As Long     'Objekt Nr.
+    Public tOBJLANG As String       'Sprache
+    Public ObjectDescription As String  'Objekt
+
+    '****************************************************************************
+    '*  PAR-Daten                                                           *
+    '****************************************************************************
+    Private _parameterCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The parameter set is Private, like the message and caption sets, so its table and row are
+    ''' reachable only from members of Database.
+    ''' </summary>
+    Private _parameterAdapter As OleDb.OleDbDataAdapter
+    Private _parameterTable As DataTable
+    Private _parameterRow As DataRow
+
+    Public ParameterSequence As Long
+    Public tPALIZENZ As String
+    Public tPASUNR As String
+    Public tPAKENNWORT As String
+    Public tPAFTPADR As String
+    Public tPAFTPUSR As String
+    Public tPAFTPPWD As String
+    Public tPAFTPSTO As String
+    Public tPANWO As String
+    ''' <summary>
+    ''' tPADAINT is Integer and defaults to 0. Code that uses it as a divisor or loop count sees 0
+    ''' until the parameters are loaded.
+    ''' </summary>
+    Public tPADAINT As Integer
+    Public tPASPRACHE As String
+    Public ParameterSmtpServer As String
+    Public ParameterSmtpUser As String
+    Public ParameterSmtpPassword As String
+    ''' <summary>
+    ''' ParameterSmtpSsl defaults to False. A freshly created instance therefore reports no SSL
+    ''' until the parameter record has been copied in.
+    ''' </summary>
+    Public ParameterSmtpSsl As Boolean
+    ''' <summary>
+    ''' tPAMANDANT and tPASTANDORT are Long, while the matching Mandant and Standort fields of most
+    ''' other areas (tMANR, tBKSTORT, tAMSTORT) are String. Comparing across them converts the
+    ''' string, which throws InvalidCastException on non-numeric text.
+    ''' </summary>
+    Public tPAMANDANT As Long
+    Public tPASTANDORT As Long
+    Public tPAPERSNR As String
+
+    '****************************************************************************
+    '*  Bediener-Daten                                                          *
+    '****************************************************************************
+    Private _bookingCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The command, adapter, table and row of the Bediener section are Private, yet the typed
+    ''' fields that follow are Public. Outside code can read and set the field values but cannot
+    ''' reach the table they come from.
+    ''' </summary>
+    Private _bookingAdapter As OleDb.OleDbDataAdapter
+    Private _bookingTable As DataTable
+    Private _bookingRow As DataRow
+
+    '** Tabellenfelder **
+    Public BookingSequence As Long         'LfdNr.
+    ''' <summary>
+    ''' tBKDATUM is a Long rather than a Date, so any date arithmetic on it is plain integer
+    ''' arithmetic. Copying it into an Integer date field such as tPMDATUM or tPKDATUM narrows, and
+    ''' with the default overflow checking that throws OverflowException above 2,147,483,647.
+    ''' </summary>
+    Public tBKDATUM As Long
+    Public BookingPersonId As Long          'Personal_ID
+    Public BookingEmployeeNumber As String        'Mandant
+    Public tBKSTORT As String       'Standort
+    Public BookingKey As Long           'Key
+    Public BookingCostCenter As String        'Kostenstelle
+    Public tBKAUFTRAG As String     'Auftrag
+    Public BookingSerialNumber As Integer        'Schichtnr.
+    ''' <summary>
+    ''' BookingWeeklyHours is a Double, so it holds fractional values such as 38.5. Copying it into
+    ''' an Integer rounds half to even, so 38.5 becomes 38 and 39.5 becomes 40.
+    ''' </summary>
+    Public BookingWeeklyHours As Double        'Wo.Anz.
+    Public tBKKERNANF As Integer    'Kern von
+    Public tBKKERNEND As Integer    'Kern bis
+    Public BookingStart As Integer       'Schicht von
+    Public tBKSEND As Integer       'Schicht bis
+    Public tBKKARANF As Integer       'Schicht von
+    Public tBKKAREND As Integer       'Schicht bis
+    ''' <summary>
+    ''' Here a single BookingPeriodType serves all three break periods. BookingCalendar and
+    ''' TimeModelSchedule, by contrast, carry a separate type field for each of their three periods,
+    ''' so copying between them needs a choice of which type to use.
+    ''' </summary>
+    Public BookingPeriodType As Integer       'Pausentyp
+    Public BookingPeriod1Start As Integer      'P1 von
+    Public tBKP1END As Integer      'P1 bis
+    Public BookingPeriod1Total As Integer      'P1 Gesamt
+    Public BookingPeriod2Start As Integer      'P2 von
+    Public tBKP2END As Integer      'P2 bis
+    Public BookingPeriod2Total As Integer      'P2 Gesamt
+    Public BookingPeriod3Start As Integer      'P3 von
+    Public tBKP3END As Integer       'P3 bis
+    Public BookingPeriod3Total As Integer      'P3 Gesamt
+    Public BookingAdditional1 As Integer       'ZUS_1
+    Public BookingAdditionalType1 As Integer    'ZUS_1_TYP
+    Public tBKWOTAG As Integer      'Wochentage
+    Public BookingAdditional2 As Integer       'ZUS_2
+    Public BookingAdditionalType2 As Integer    'ZUS_2_TYP
+    Public BookingAdditional3 As Integer       'ZUS_3
+    Public BookingAdditionalType3 As Integer    'ZUS_3_TYP
+    ''' <summary>
+    ''' tBKEXPORT is an Integer, not a Boolean, so it can hold more than two states. It starts at 0.
+    ''' </summary>
+    Public tBKEXPORT As Integer    'EXPORT
+
+    '****************************************************************************
+    '*  Buchungs-Daten                                                          *
+    '****************************************************************************
+    Private _bookingPositionCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The booking-position set is Private, like the booking set above it.
+    ''' </summary>
+    Private _bookingPositionAdapter As OleDb.OleDbDataAdapter
+    Private _bookingPositionTable As DataTable
+    Private _bookingPositionRow As DataRow
+
+    ''' <summary>
+    ''' BookingPositionBookingSequence is Long, the same type as BookingSequence, so position values
+    ''' can be matched to a booking by plain equality.
+    ''' </summary>
+    Public BookingPositionBookingSequence As Long     'Pers-ID
+    Public BookingPositionSequence As Long     'LfdNr.
+    ''' <summary>
+    ''' BookingPositionTime and BookingPositionCode are Long, while the comparable clock-in and
+    ''' punch fields (ClockInTime, tBUPZEIT, tBUPBSKEY) are Integer. Copying them across narrows and
+    ''' throws OverflowException above 2,147,483,647.
+    ''' </summary>
+    Public BookingPositionTime As Long      'Zeit
+    Public BookingPositionCode As Long     'Key
+
+    '****************************************************************************
+    '*  LET-Daten                                                               *
+    '****************************************************************************
+    Public ServiceCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The service area keeps five independent free-text String fields, each of which is Nothing
+    ''' until assigned.
+    ''' </summary>
+    Public ServiceAdapter As OleDb.OleDbDataAdapter
+    Public ServiceTable As DataTable
+    Public ServiceRow As DataRow
+
+    '** Tabellenfelder **
+    Public ServiceObjectNumber As Long     'Objekt Nr..
+    Public ServiceField1 As String    'Freitext 1
+    Public ServiceField2 As String    'Freitext 2
+    Public ServiceField3 As String    'Freitext 3
+    Public ServiceField4 As String    'Freitext 4
+    Public ServiceField5 As String    'Freitext 5
+
+    '****************************************************************************
+    '*  LP-Daten                                                                *
+    '****************************************************************************
+    Private _workPlanCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The work-plan set is Private, while its typed fields are Public.
+    ''' </summary>
+    Private _workPlanAdapter As OleDb.OleDbDataAdapter
+    Private _workPlanTable As DataTable
+    Private _workPlanRow As DataRow
+
+    '** Tabellenfelder **
+    Public tLPSTORT As Long         'Standort
+    Public WorkPlanOperationNumber As Long         'Betrieb
+    Public WorkPlanNumber As String          'Routen-Nr.
+    Public tLPAKTIV As Boolean      'Aktiv
+    Public tLPNACH As String        'Nachf.Station
+    Public WorkPlanFirstName As String         'Vorg.Station
+    ''' <summary>
+    ''' tLPURLTAGE and tLPURLREST are Double and keep fractional values such as 12.5. tLPURLANF is
+    ''' Long.
+    ''' </summary>
+    Public tLPURLTAGE As Double     'Urlaubstage
+    Public tLPURLANF As Long        'Urlaub Anfangsdatum
+    Public tLPURLREST As Double     'Urlaub Resttage
+    ''' <summary>
+    ''' WorkPlanTimeAccount is Long, so a minute balance can go far beyond the Integer limit of
+    ''' 2,147,483,647 without overflowing.
+    ''' </summary>
+    Public WorkPlanTimeAccount As Long       'Zeitkonto Minuten
+    Public WorkPlanTimeModelNumber As Long          'Zeitmodell-Nr.
+    Public WorkPlanCostCenter As String        'Kostenstelle
+
+    '****************************************************************************
+    '*  AK-Daten                                                           *
+    '****************************************************************************
+    Public ClockInCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' This area has two complete sets, ClockIn and ClockInDetail, each with its own command,
+    ''' adapter, table and row. Filling or changing one table leaves the other untouched. The same
+    ''' two-set layout repeats for most areas below.
+    ''' </summary>
+    Public ClockInAdapter As OleDb.OleDbDataAdapter
+    Public ClockInTable As DataTable
+    Public ClockInRow As DataRow
+
+    '****************************************************************************
+    '*  AKF-Daten (Arbeitskonto-Felder)                                         *
+    '****************************************************************************
+    Public ClockInDetailCommand As OleDb.OleDbCommand
+    Public ClockInDetailAdapter As OleDb.OleDbDataAdapter
+    Public ClockInDetailTable As DataTable
+    Public ClockInDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public ClockInBookingSequence As Long     'Buchungs.LfdNr
+    Public ClockInSequence As Long     'Tagesinfo LfdNr.
+    Public ClockInTime As Integer   'Zeit
+    ''' <summary>
+    ''' tAKBSKEY is Integer, the same type as tBSKEY in the booking-code area, so the two compare
+    ''' directly.
+    ''' </summary>
+    Public tAKBSKEY As Integer  'BS-Key
+    Public ClockInGps As String     'GPS
+
+    '****************************************************************************
+    '*  AM-Daten                                           *
+    '****************************************************************************
+    Public MonthlyAttendanceCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The monthly-attendance area again has two independent sets, with its typed fields after the
+    ''' detail set.
+    ''' </summary>
+    Public MonthlyAttendanceAdapter As OleDb.OleDbDataAdapter
+    Public MonthlyAttendanceTable As DataTable
+    Public MonthlyAttendanceRow As DataRow
+
+    '****************************************************************************
+    '*  AMF-Felder                                                              *
+    '****************************************************************************
+    Public MonthlyAttendanceDetailCommand As OleDb.OleDbCommand
+    Public MonthlyAttendanceDetailAdapter As OleDb.OleDbDataAdapter
+    Public MonthlyAttendanceDetailTable As DataTable
+    Public MonthlyAttendanceDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public MonthlyAttendanceSequence As Long
+    Public MonthlyAttendanceYear As Integer
+    ''' <summary>
+    ''' tAMMONAT and tAMTAG are Byte, which holds 0 to 255. Assigning a larger value, for example
+    ''' 256 from an Integer, throws OverflowException. tMTMONAT and tMOMONAT are Integer fields.
+    ''' </summary>
+    Public tAMMONAT As Byte
+    Public tAMMAND As String
+    Public tAMSTORT As String
+    Public MonthlyAttendancePersonNumber As String
+    Public tAMPNNAME As String
+    Public tAMTAG As Byte
+    Public tAMBEGINN As Integer
+    Public tAMPAUSE As Integer
+    Public tAMENDE As Integer
+    Public tAMARBZEIT As Integer
+    Public MonthlyAttendanceAbsent As String
+    Public tAMBEMERK As String
+    ''' <summary>
+    ''' tAMDATUM is a String, while the other date fields in this class are Long, Integer or Date.
+    ''' Moving a date between them needs parsing or formatting.
+    ''' </summary>
+    Public tAMDATUM As String
+
+    '****************************************************************************
+    '*  AT-Daten                                                           *
+    '****************************************************************************
+    Public DailyAttendanceCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The daily-attendance area has two independent sets, like the areas above.
+    ''' </summary>
+    Public DailyAttendanceAdapter As OleDb.OleDbDataAdapter
+    Public DailyAttendanceTable As DataTable
+    Public DailyAttendanceRow As DataRow
+
+    '****************************************************************************
+    '*  ATF-Felder                                                              *
+    '****************************************************************************
+    Public DailyAttendanceDetailCommand As OleDb.OleDbCommand
+    Public DailyAttendanceDetailAdapter As OleDb.OleDbDataAdapter
+    Public DailyAttendanceDetailTable As DataTable
+    Public DailyAttendanceDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public DailyAttendancePersonNumber As String
+    Public tATNAME As String
+    Public tATTYP As String
+    Public tATHINWEIS As String
+
+    ''' <summary>
+    ''' The nine TimeFrom/BS pairs are separate named fields, not an array, so they cannot be walked
+    ''' in a loop by index. Code that handles all nine must name each one, and a tenth slot would
+    ''' mean new fields plus changes wherever the pairs are copied.
+    ''' </summary>
+    Public DailyAttendanceTimeFrom1 As Integer
+    ''' <summary>
+    ''' tATBS1 to tATBS9 are Integer, the same type as tBSKEY, so each can be compared with a
+    ''' booking code without conversion.
+    ''' </summary>
+    Public tATBS1 As Integer
+    Public DailyAttendanceTimeFrom2 As Integer
+    Public tATBS2 As Integer
+    Public DailyAttendanceTimeFrom3 As Integer
+    Public tATBS3 As Integer
+    Public DailyAttendanceTimeFrom4 As Integer
+    Public tATBS4 As Integer
+    Public DailyAttendanceTimeFrom5 As Integer
+    Public tATBS5 As Integer
+    Public DailyAttendanceTimeFrom6 As Integer
+    Public tATBS6 As Integer
+    Public DailyAttendanceTimeFrom7 As Integer
+    Public tATBS7 As Integer
+    Public DailyAttendanceTimeFrom8 As Integer
+    Public tATBS8 As Integer
+    Public DailyAttendanceTimeFrom9 As Integer
+    Public tATBS9 As Integer
+
+    '****************************************************************************
+    '*  MT-Daten                                                           *
+    '****************************************************************************
+    Public MonthlyTotalCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The monthly-total area has a single command, adapter, table and row.
+    ''' </summary>
+    Public MonthlyTotalAdapter As OleDb.OleDbDataAdapter
+    Public MonthlyTotalTable As DataTable
+    Public MonthlyTotalRow As DataRow
+
+    '** Tabellenfelder **
+    Public MonthlyTotalSequence As Long
+    Public tMTMANR As String
+    Public tMTSTORT As String
+    Public MonthlyTotalPersonNumber As String
+    Public MonthlyTotalYear As Integer
+    Public tMTMONAT As Integer
+    Public tMTNAME As String
+    Public MonthlyTotalDepartment As String
+    Public MonthlyTotalDepartmentText As String
+    Public MonthlyTotalCostCenter As String
+    Public MonthlyTotalCostCenterText As String
+    Public tMTBEMERK As String
+    ''' <summary>
+    ''' These day counts are Integer, while the leave and sickness counts below are Double. Copying
+    ''' a Double count into them rounds half to even, so 2.5 becomes 2 and 3.5 becomes 4.
+    ''' </summary>
+    Public MonthlyTotalTotalDays As Integer
+    Public MonthlyTotalStandardDays As Integer
+    Public MonthlyTotalAccountDays As Integer
+    ''' <summary>
+    ''' The Double day fields keep fractional counts such as 0.5 or 2.5 without rounding.
+    ''' </summary>
+    Public MonthlyTotalLeaveDays As Double
+    Public tMTSOUTG As Double
+    Public MonthlyTotalSickDays As Double
+    Public MonthlyTotalContinuingDays As Double
+    Public MonthlyTotalChildSickDays As Double
+
+    '****************************************************************************
+    '*  TP-Daten                                                                *
+    '****************************************************************************
+    Public DayPlanCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The day-plan area has a single set. Its tTPTAG and tTPTYP fields are Strings.
+    ''' </summary>
+    Public DayPlanAdapter As OleDb.OleDbDataAdapter
+    Public DayPlanTable As DataTable
+    Public DayPlanRow As DataRow
+
+    '** Tabellenfelder **
+    Public DayPlanSequence As Long     'LfdNr.
+    Public tTPTAG As String
+    Public tTPTYP As String      'Typ
+
+    '****************************************************************************
+    '*  PM-Daten (Personal-Merker)                              *
+    '****************************************************************************
+    Public PersonnelMeasureCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The personnel-measure area has a single set.
+    ''' </summary>
+    Public PersonnelMeasureAdapter As OleDb.OleDbDataAdapter
+    Public PersonnelMeasureTable As DataTable
+    Public PersonnelMeasureRow As DataRow
+
+    '** Tabellenfelder **
+    Public tPMMANR As String       'Mandant
+    Public tPMSTORT As String      'Standort
+    Public PersonnelMeasurePersonNumber As String       'Personal-Nr.
+    ''' <summary>
+    ''' tPMDATUM is Integer, while booking dates such as tBKDATUM and tBUKDATUM are Long, and
+    ''' tPMDRUDAT is a String. The three date representations do not convert into one another
+    ''' implicitly without risk of overflow or parse errors.
+    ''' </summary>
+    Public tPMDATUM As Integer     'm-Datum
+    Public PersonnelMeasureSequence As Long        'LfdNr.
+    Public tPMNAME As String       'Merker
+    Public tPMTEXT As String       'Text
+    Public tPMDRUDAT As String       'Druck-Datum
+
+    '****************************************************************************
+    '*  0-Daten                                                                 *
+    '****************************************************************************
+    Public ExecuteCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' This generic set is not tied to one table by its names. Each new assignment to
+    ''' ExecuteCommand, GenericAdapter, GenericTable or GenericRow replaces the previous one, so a
+    ''' caller must read its results before other code reuses the fields.
+    ''' </summary>
+    Public GenericAdapter As OleDb.OleDbDataAdapter
+    Public GenericTable As DataTable
+    Public GenericRow As DataRow
+
+    '****************************************************************************
+    '*  AB-Daten (Abteilung)                                                    *
+    '****************************************************************************
+    Public AbsenceCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The absence area has two independent sets, with its typed fields after the detail set.
+    ''' </summary>
+    Public AbsenceAdapter As OleDb.OleDbDataAdapter
+    Public AbsenceTable As DataTable
+    Public AbsenceRow As DataRow
+
+    '****************************************************************************
+    '*  ABF-Daten (Abteilung-Felder)                                            *
+    '****************************************************************************
+    Public AbsenceDetailCommand As OleDb.OleDbCommand
+    Public AbsenceDetailAdapter As OleDb.OleDbDataAdapter
+    Public AbsenceDetailTable As DataTable
+    Public AbsenceDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public AbsenceSequence As Long
+    Public tABMANR As String
+    Public tABSTORT As String
+    Public AbsenceNumber As String
+    Public AbsenceDescription As String
+
+    '****************************************************************************
+    '*  AC-Daten (Auftrag-Code)                                                    *
+    '****************************************************************************
+    Public AccountCommand As OleDb.OleDbCommand
+    Public AccountAdapter As OleDb.OleDbDataAdapter
+    Public AccountTable As DataTable
+    Public AccountRow As DataRow
+
+    '****************************************************************************
+    '*  ACF-Daten (Codes je Auftrag)                                            *
+    '****************************************************************************
+    Public AccountDetailCommand As OleDb.OleDbCommand
+    Public AccountDetailAdapter As OleDb.OleDbDataAdapter
+    Public AccountDetailTable As DataTable
+    Public AccountDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public tACTYP As Byte       'Typ
+    Public tACNAME As String    'Name
+    Public tACOBJ As Long     'Wert
+    ''' <summary>
+    ''' The seven Boolean flags are independent fields that start as False. Nothing in this class
+    ''' prevents any combination of them, for example both tACLOE and AccountNew being True.
+    ''' </summary>
+    Public tACOFF As Boolean       'Offen
+    Public tACAEN As Boolean       'Geändert
+    Public tACLOE As Boolean       'Gelöscht
+    Public AccountNew As Boolean       'Neu
+    Public tACTEIL As Boolean       'Geändert
+    Public AccountPrinted As Boolean       'Gedruckt
+    Public tACEXP As Boolean       'Exportiert
+
+    '****************************************************************************
+    '*  AU-Daten (Auftrag)                                                    *
+    '****************************************************************************
+    Public OrderCommand As OleDb.OleDbCommand
+    Public OrderAdapter As OleDb.OleDbDataAdapter
+    Public OrderTable As DataTable
+    Public OrderRow As DataRow
+
+    '****************************************************************************
+    '*  AUF-Daten (Auftrag-Felder)                                            *
+    '****************************************************************************
+    Public OrderDetailCommand As OleDb.OleDbCommand
+    Public OrderDetailAdapter As OleDb.OleDbDataAdapter
+    Public OrderDetailTable As DataTable
+    Public OrderDetailRow As DataRow
+
+    '** Tabellenfelder **
+
+    Public tAUMANR As String
+    Public tAUSTORT As String
+    Public tAUNR As String
+    Public OrderDescription As String
+    Public tAUBEMERK As String
+    ''' <summary>
+    ''' tAUTRANSDAT and tAUERFDAT are Date value fields. They never hold a null: until loaded they
+    ''' are Date.MinValue, 1 January 0001, and a database NULL has to be mapped to some value before
+    ''' it can be stored in them.
+    ''' </summary>
+    Public tAUTRANSDAT As Date
+    Public tAUERFDAT As Date
+    Public tAUERLEDIGT As Boolean
+
+    '****************************************************************************
+    '*  BUK-Daten (Buchungen)
+    '****************************************************************************
+    Public BookingCalendarCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The BUK area has two independent sets, like the other two-set areas.
+    ''' </summary>
+    Public BookingCalendarAdapter As OleDb.OleDbDataAdapter
+    Public BookingCalendarTable As DataTable
+    Public BookingCalendarRow As DataRow
+
+    '****************************************************************************
+    '*  BUKF-Daten (Buchungsköpfe-Felder)
+    '****************************************************************************
+    Public BookingCalendarDetailCommand As OleDb.OleDbCommand
+    Public BookingCalendarDetailAdapter As OleDb.OleDbDataAdapter
+    Public BookingCalendarDetailTable As DataTable
+    Public BookingCalendarDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public tBUKMANR As String      'Mandant
+    Public tBUKSTORT As String     'Standort
+    ''' <summary>
+    ''' tBUKDATUM is Long, matching tBKDATUM and tEPDATUM, so those dates compare directly without
+    ''' conversion.
+    ''' </summary>
+    Public tBUKDATUM As Long       'Datum
+    Public BookingCalendarPersonNumber As String      'Person
+    Public BookingCalendarSequence As Long       'LfdNr.
+    Public tBUKKST As String       'Kostenstelle
+    Public tBUKABTL As String      'Abteilung
+    Public BookingCalendarSerialNumber As Integer      'Schichtnr.
+    Public BookingCalendarDays As Integer     'Zans.Tag
+    ''' <summary>
+    ''' BookingCalendarDailyHours is a Double, while BookingCalendarDays is an Integer. Rounding
+    ''' applies only when the hours are copied into an Integer.
+    ''' </summary>
+    Public BookingCalendarDailyHours As Double       'Tages.Anz.
+    ''' <summary>
+    ''' Kern, Schicht and Karenz times each appear twice here, as a plan value beside a second
+    ''' Integer field labelled as a deviation. The two fields are independent, so code that sets one
+    ''' does not change the other.
+    ''' </summary>
+    Public tBUKKERNANF As Integer  'Kern Anf.Zt.
+    Public BookingCalendarPeriodStart As Integer    'Anf.Zt.abw.
+    Public tBUKKERNEND As Integer  'Kern End-Zt.
+    Public BookingCalendarPeriodEnd As Integer    'End-Zt.abw.
+    Public tBUKSANF As Integer     'Schicht von
+    Public BookingCalendarTimeStart As Integer     'Anf.abw.
+    Public tBUKSEND As Integer     'Schicht bis
+    Public tBUKZEND As Integer     'Ende.abw.
+    Public tBUKKARANF As Integer     'Schicht von
+    Public BookingCalendarCardTimeStart As Integer    'Anf.abw.
+    Public tBUKKAREND As Integer     'Schicht bis
+    Public tBUKZKAREND As Integer     'Ende.abw.
+    ''' <summary>
+    ''' Each of the three periods here has its own type, start, end and total, the same shape as the
+    ''' TimeModelSchedule period fields. Values can therefore be copied one to one, period by
+    ''' period.
+    ''' </summary>
+    Public BookingCalendarPeriod1Type As Integer    'P1.Typ
+    Public BookingCalendarPeriod1Start As Integer    'P1.Anfang
+    Public tBUKP1END As Integer    'P1.Ende
+    Public BookingCalendarPeriod1Total As Integer    'P1.Gesamt
+    Public BookingCalendarPeriod2Type As Integer    'P2.Typ
+    Public BookingCalendarPeriod2Start As Integer    'P2.Anfang
+    Public tBUKP2END As Integer    'P2.Ende
+    Public BookingCalendarPeriod2Total As Integer    'P2.Gesamt
+    Public BookingCalendarPeriod3Type As Integer    'P3.Typ
+    Public BookingCalendarPeriod3Start As Integer    'P3.Anfang
+    Public tBUKP3END As Integer    'P3.Ende
+    Public BookingCalendarPeriod3Total As Integer    'P3.Gesamt
+
+    '****************************************************************************
+    '*  BUP-Daten (Buchungen-Positionen)
+    '****************************************************************************
+    Public BookingItemCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The BUP area pairs its table with BookingPunchRow, and the BUPF set pairs its table with
+    ''' BookingPunchDetailRow. The row names differ from their table names.
+    ''' </summary>
+    Public BookingItemAdapter As OleDb.OleDbDataAdapter
+    Public BookingItemTable As DataTable
+    Public BookingPunchRow As DataRow
+
+    '****************************************************************************
+    '*  BUPF-Daten (Buchungsköpfe-Felder)
+    '****************************************************************************
+    Public BookingItemSqlCommand As OleDb.OleDbCommand
+    Public BookingItemSqlAdapter As OleDb.OleDbDataAdapter
+    Public BookingItemSqlTable As DataTable
+    Public BookingPunchDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public tBUPBULFD As Long      'BU-LfdNr.
+    Public BookingPunchSequence As Long       'LfdNr.
+    Public tBUPZEIT As Integer       'Zeit
+    ''' <summary>
+    ''' tBUPBSKEY is Integer like tBSKEY, while BookingKey and BookingPositionCode are Long. Copying
+    ''' a Long key into this field narrows.
+    ''' </summary>
+    Public tBUPBSKEY As Integer       'Bewegungsschlüssel
+    Public BookingPunchGps As String       'GPS
+
+    '****************************************************************************
+    '*  BS-Daten (Bewegungsschlüssel)
+    '****************************************************************************
+    Public BookingCodeCommand As OleDb.OleDbCommand
+    Public BookingCodeAdapter As OleDb.OleDbDataAdapter
+    Public BookingCodeTable As DataTable
+    Public BookingCodeRow As DataRow
+
+    '** Tabellenfelder **
+    Public BookingCodeSequence As Long      'LfdNr.
+    ''' <summary>
+    ''' tBSKEY is the Integer type that the other key fields share (tAKBSKEY, tBUPBSKEY, tATBS1 to
+    ''' tATBS9).
+    ''' </summary>
+    Public tBSKEY As Integer
+    Public tBSTEXT As String
+    Public BookingCodeShortName As String
+    ''' <summary>
+    ''' These Boolean flags are separate fields that default to False. The declarations do not stop
+    ''' a code from being marked, for example, both tBSURLAUB and tBSKRANK.
+    ''' </summary>
+    Public tBSAZEIN As Boolean   'AZ ein.
+    Public tBSAZAUS As Boolean   'AZ aus.
+    Public BookingCodeCountsWorkTime As Boolean
+    Public tBSURLAUB As Boolean
+    Public BookingCodeFree As Boolean
+    Public tBSKRANK As Boolean
+    Public BookingCodeAbsent As Boolean
+    Public BookingCodeOffSite As Boolean
+
+    '****************************************************************************
+    '*  EP-Daten (Einsatzplanung)
+    '****************************************************************************
+    Public ShiftPlanCommand As OleDb.OleDbCommand
+    Public ShiftPlanAdapter As OleDb.OleDbDataAdapter
+    Public ShiftPlanTable As DataTable
+    Public ShiftPlanRow As DataRow
+    ''' <summary>
+    ''' ShiftPlanDataSet sits beside ShiftPlanTable. A DataTable can belong to only one DataSet at a
+    ''' time, so adding ShiftPlanTable here while it is already in another DataSet throws
+    ''' ArgumentException.
+    ''' </summary>
+    Public ShiftPlanDataSet As DataSet
+
+    '****************************************************************************
+    '*  EPF-Daten (Einsatzplanung-Felder)
+    '****************************************************************************
+    Public ShiftPlanDetailCommand As OleDb.OleDbCommand
+    Public ShiftPlanDetailAdapter As OleDb.OleDbDataAdapter
+    Public ShiftPlanDetailTable As DataTable
+    Public ShiftPlanDetailRow As DataRow
+
+    ''' <summary>
+    ''' This third set gives the shift-plan area a separate adapter and table, independent of both
+    ''' sets above, so filling it leaves them unchanged.
+    ''' </summary>
+    Public ShiftPlanExtraDetailCommand As OleDb.OleDbCommand
+    Public ShiftPlanExtraDetailAdapter As OleDb.OleDbDataAdapter
+    Public ShiftPlanExtraDetailTable As DataTable
+    Public ShiftPlanExtraDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public tEPMANR As String      'Mandant
+    Public tEPSTORT As String     'Standort
+    Public ShiftPlanPersonNumber As String       'Person
+    ''' <summary>
+    ''' tEPDATUM is Long, tEPVON and tEPBIS are Integer, and tEPDATANZ is a Date that starts as
+    ''' Date.MinValue until it is assigned.
+    ''' </summary>
+    Public tEPDATUM As Long     'Datum
+    Public tEPVON As Integer     'Zeit von
+    Public tEPBIS As Integer     'Zeit bis
+    Public tEPDATANZ As Date     'angezeigt am
+    Public tEPBEMERK As String     'Bemerkung
+
+    '****************************************************************************
+    '*  FT-Daten (Feiertage)
+    '****************************************************************************
+    Public HolidayCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The holiday area has two independent sets, with its typed fields after the detail set.
+    ''' </summary>
+    Public HolidayAdapter As OleDb.OleDbDataAdapter
+    Public HolidayTable As DataTable
+    Public HolidayRow As DataRow
+
+    '****************************************************************************
+    '*  FTF-Daten (Feiertage-Felder)
+    '****************************************************************************
+    Public HolidayDetailCommand As OleDb.OleDbCommand
+    Public HolidayDetailAdapter As OleDb.OleDbDataAdapter
+    Public HolidayDetailTable As DataTable
+    Public HolidayDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public HolidaySequence As Long        'LfdNr.
+    Public tFTMANR As String        'Mandant
+    Public tFTSTORT As String        'Standort
+    ''' <summary>
+    ''' The holiday record carries both a Date field and a Long date field, tFTDATLNG. The two are
+    ''' independent variables, so code that changes one has to set the other itself.
+    ''' </summary>
+    Public tFTDATUM As Date          'Datum
+    Public HolidayDescription As String          'Bezeichnung
+    Public tFTANF As Integer         'Anfang
+    Public tFTDATLNG As Long         'Datum-Long
+
+    '****************************************************************************
+    '*  KW-Daten (Kostenwerte)
+    '****************************************************************************
+    Public CalendarWeekCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The KW area has two independent sets.
+    ''' </summary>
+    Public CalendarWeekAdapter As OleDb.OleDbDataAdapter
+    Public CalendarWeekTable As DataTable
+    Public CalendarWeekRow As DataRow
+
+    '****************************************************************************
+    '*  KWF-Daten (Kostenwerte-Felder)                               *
+    '****************************************************************************
+    Public CalendarWeekDetailCommand As OleDb.OleDbCommand
+    Public CalendarWeekDetailAdapter As OleDb.OleDbDataAdapter
+    Public CalendarWeekDetailTable As DataTable
+    Public CalendarWeekDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public CalendarWeekSequence As Integer        'LfdNr.
+    Public tKWNAME As String          'Name
+    Public CalendarWeekCode As String          'Kennung
+    Public CalendarWeekEmployeeNumber As String          'Mandant
+    Public tKWSTORT As String         'Standort
+
+    '****************************************************************************
+    '*  KS-Daten (Kostenstellen)
+    '****************************************************************************
+    Public CostCenterCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The cost-centre area has two independent sets.
+    ''' </summary>
+    Public CostCenterAdapter As OleDb.OleDbDataAdapter
+    Public CostCenterTable As DataTable
+    Public CostCenterRow As DataRow
+
+    '****************************************************************************
+    '*  KSF-Daten (Kostenstellen-Felder)
+    '****************************************************************************
+    Public CostCenterDetailCommand As OleDb.OleDbCommand
+    Public CostCenterDetailAdapter As OleDb.OleDbDataAdapter
+    Public CostCenterDetailTable As DataTable
+    Public CostCenterDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public CostCenterSequence As Long       'LfdNr.
+    Public tKSMANR As String      'Mandant
+    Public tKSSTORT As String     'Standort
+    ''' <summary>
+    ''' CostCenterNumber is a String, the same type as BookingCostCenter, WorkPlanCostCenter,
+    ''' PersonCostCenter and MonthlyTotalCostCenter, so these compare directly.
+    ''' </summary>
+    Public CostCenterNumber As String        'Kostenstelle
+    Public CostCenterDescription As String       'Bezeichnung
+
+    '****************************************************************************
+    '*  LZ-Daten (Lizenz)
+    '****************************************************************************
+    Public LicenseCommand As OleDb.OleDbCommand
+    Public LicenseAdapter As OleDb.OleDbDataAdapter
+    Public LicenseTable As DataTable
+    Public LicenseRow As DataRow
+
+
+    '** Tabellenfelder **
+    Public LicenseKey As String
+
+    '****************************************************************************
+    '*  MA-Daten (Mandanten)
+    '****************************************************************************
+    Public EmployeeCommand As OleDb.OleDbCommand
+    Public EmployeeAdapter As OleDb.OleDbDataAdapter
+    Public EmployeeTable As DataTable
+    Public EmployeeRow As DataRow
+    ''' <summary>
+    ''' EmployeeDataSet follows the same rule as ShiftPlanDataSet: EmployeeTable can join it only if
+    ''' it is not already part of another DataSet.
+    ''' </summary>
+    Public EmployeeDataSet As DataSet
+
+    '** Tabellenfelder **
+    Public tMANR As String          'Mandant-Nr.
+    Public tMABEZ As String        'Bezeichnung
+
+    '****************************************************************************
+    '*  MO-Daten (Monats-Statistik
+    '****************************************************************************
+    Public MonthlySummaryCommand As OleDb.OleDbCommand
+    Public MonthlySummaryAdapter As OleDb.OleDbDataAdapter
+    Public MonthlySummaryTable As DataTable
+    Public MonthlySummaryRow As DataRow
+
+    '** Tabellenfelder **
+    Public MonthlySummarySequence As Long         'LfdNr.
+    Public tMOMANR As String        'Mandant
+    Public tMOSTORT As String       'Standort
+    Public MonthlySummaryPersonNumber As String        'Person
+    Public tMOJAHR As Integer       'Jahr
+    Public tMOMONAT As Integer      'Monat
+    Public tMOBEMERK As String      'Bemerkung
+    ''' <summary>
+    ''' tMOGESAZ, tMOSTDAZ and MonthlySummaryAccountDays are Integer, while the leave and sickness
+    ''' fields after them are Double. This mirrors the Integer and Double split of the MT fields.
+    ''' </summary>
+    Public tMOGESAZ As Integer      'Ges. Ist
+    Public tMOSTDAZ As Integer      'Ges. Soll
+    Public MonthlySummaryAccountDays As Integer      'Konto-Saldo
+    Public tMOURLTG As Double       'Urlaub
+    Public tMOSOUTG As Double       'S/O
+    Public tMOKRATG As Double       'Krank
+    Public tMOFORTG As Double       'Fortbildung
+    Public MonthlySummaryChildSickDays As Double       'Kinderkrank
+
+    '****************************************************************************
+    '*  PF-Daten (Parameter-Felder)                              *
+    '****************************************************************************
+    Public ProfileCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The profile area has two independent sets.
+    ''' </summary>
+    Public ProfileAdapter As OleDb.OleDbDataAdapter
+    Public ProfileTable As DataTable
+    Public ProfileRow As DataRow
+
+    '****************************************************************************
+    '*  PFF-Daten
+    '****************************************************************************
+    Public ProfileDetailCommand As OleDb.OleDbCommand
+    Public ProfileDetailAdapter As OleDb.OleDbDataAdapter
+    Public ProfileDetailTable As DataTable
+    Public ProfileDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public ProfileSequence As Long         'LfdNr.
+    Public ProfileEmployeeNumber As String        'Mandant
+    Public tPFSTORT As String       'Standort
+    ''' <summary>
+    ''' ProfilePersonNumber is Long, while PersonNumber and the other personnel-number fields are
+    ''' String. Matching them needs a conversion that throws on non-numeric text.
+    ''' </summary>
+    Public ProfilePersonNumber As Long          'N-Periode
+    Public ProfileStandardCalendar As Integer     'Wochenstd.kalk.
+    Public ProfileBusinessNumber As Long
+    Public tPFINTVAL As Integer     'Intervall
+    Public tPFLIZENZ As String      'Lizenz
+    ''' <summary>
+    ''' tPFFREISA, tPFFREISO and tPFFREIFT default to False, so an unloaded profile treats none of
+    ''' these days as free.
+    ''' </summary>
+    Public tPFFREISA As Boolean     'Samstag frei
+    Public tPFFREISO As Boolean     'Sonntag frei
+    Public tPFFREIFT As Boolean     'Feiertage frei
+    Public ProfileSmtpServer As String        'Email-Server
+    Public ProfileMailUser As String        'Email-User
+    Public ProfileMailPassword As String        'Email-Pwd.
+    ''' <summary>
+    ''' tPFEMPORT is a String. Turning it into a port number needs parsing, and Integer.Parse throws
+    ''' FormatException on non-numeric text.
+    ''' </summary>
+    Public tPFEMPORT As String        'Email-Port
+    Public tPFEMEIG As String       'Absender
+    Public tPFEMAUTH As Boolean     'Authentifizierung
+    Public ProfileMailSsl As Boolean     'SSL-Transp.
+    Public tPFFTPADR As String        'ftp-Pfad
+    Public ProfileFtpUser As String        'ftp-User
+    Public ProfileFtpPassword As String        'ftp-Pwd.
+    Public tPFFTPSTO As String
+    Public tPFEXPATH As String      'Ablage-Pfad
+    ''' <summary>
+    ''' tPFPNTRANS and tPFAUTRANS are Integer and start at 0 until the profile is loaded.
+    ''' </summary>
+    Public tPFPNTRANS As Integer    'Transponder-Format
+    Public tPFAUTRANS As Integer    'Auftrags-Nummer
+
+    '****************************************************************************
+    '*  PN-Daten (Personal)
+    '****************************************************************************
+    Public PersonCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The personnel area has three independent sets, PN, PNF and PNO, each with its own command,
+    ''' adapter, table and row. Refilling one table leaves the other two as they were.
+    ''' </summary>
+    Public PersonAdapter As OleDb.OleDbDataAdapter
+    Public PersonTable As DataTable
+    Public PersonRow As DataRow
+
+    '****************************************************************************
+    '*  PNF-Personal-Stammdaten
+    '****************************************************************************
+    Public PersonDetailCommand As OleDb.OleDbCommand
+    Public PersonDetailAdapter As OleDb.OleDbDataAdapter
+    Public PersonDetailTable As DataTable
+    Public PersonDetailRow As DataRow
+
+    '****************************************************************************
+    '*  PNO-Personal-Kostenstellen
+    '****************************************************************************
+    Public PersonNoteCommand As OleDb.OleDbCommand
+    Public PersonNoteAdapter As OleDb.OleDbDataAdapter
+    Public PersonNoteTable As DataTable
+    Public PersonNoteRow As DataRow
+
+    '** Tabellenfelder **
+
+    Public tPNID As Long        'ID
+    Public tPNMANR As String      'Mandant
+    Public tPNSTORT As String    'Standort
+    Public PersonNumber As String    'Personal-Nr.
+    Public PersonActive As Boolean   'Aktiv
+    Public tPNANREDE As String    'Anrede
+    Public tPNTITEL As String    'Titel
+    Public tPNNACH As String    'Nachname
+    Public tPNVOR As String    'Vorname
+    Public PersonAddition As String   'P-Zusatz
+    Public tPNSTRASSE As String   'Strasse
+    Public PersonPostalCode As String   'Postleitzahl
+    Public tPNORT As String   'Ort
+    Public tPNLAND As String   'Land
+    Public tPNTELEFON As String   'Telefon
+    Public tPNMOBIL As String   'Mobil
+    Public tPNEMAIL As String   'Email
+    Public PersonCostCenter As String   'Kostenst.
+    Public PersonDepartment As String   'Abteilung
+    Public tPNABTLTEL As String   'Abt.Tel.
+    Public tPNABTLPOS As String   'Abt.Position
+    ''' <summary>
+    ''' tPNGEBURT and the other Date fields of this area start as Date.MinValue and cannot hold a
+    ''' database NULL directly.
+    ''' </summary>
+    Public tPNGEBURT As Date     'Geburtsdatum
+    Public tPNGEBORT As String   'Geburtsort
+    Public tPNGESCHLECHT As String   'Geschlecht
+    Public tPNNAT As String   'Nationalität
+    Public tPNBEMERKUNG As String   'Bemerkungen
+    Public PersonMonthlyHours As Double    'M-MA-Anz.
+    Public tPNURLTAGE As Double  'Urlaubstage
+    Public tPNURLANF As Long    'Urlaubsjahr
+    Public tPNRESTURL As Double  'Url.Resttage
+    Public tPNVERFURL As Double  'Verf.Urlaub
+    ''' <summary>
+    ''' The three entry and exit Date pairs are separate fields, not a list, so a fourth pair would
+    ''' need new fields. Unused pairs stay at Date.MinValue.
+    ''' </summary>
+    Public tPNEIN1 As Date     'MA-Eintritt
+    Public tPNAUS1 As Date     'MA-Austritt
+    Public tPNEIN2 As Date     'MA-Eintritt
+    Public tPNAUS2 As Date     'MA-Austritt
+    Public tPNEIN3 As Date     'MA-Eintritt
+    Public tPNAUS3 As Date     'MA-Austritt
+    ''' <summary>
+    ''' PersonTimeModelNumber is a String, matching TimeModelNumber, whereas WorkPlanTimeModelNumber
+    ''' is Long. Linking a work plan to a time model needs a conversion.
+    ''' </summary>
+    Public PersonTimeModelNumber As String    'Zeitmodell
+    Public tPNPICPATH As String    'Bildpfad
+    ''' <summary>
+    ''' tPNFARBE and tPNFONT are Long values and are 0 until a record is copied in.
+    ''' </summary>
+    Public tPNFARBE As Long    'Farbe
+    Public tPNFONT As Long    'Schriftart
+    Public tPNAENDDAT As Date     'Änderungsdatum
+    Public PersonChangedUser As String   'Änderungsbediener
+    '****************************************************************************
+    '*  PK-Daten (Personal-Kontakt)
+    '****************************************************************************
+    Public PersonnelCardCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The PK area has two independent sets.
+    ''' </summary>
+    Public PersonnelCardAdapter As OleDb.OleDbDataAdapter
+    Public PersonnelCardTable As DataTable
+    Public PersonnelCardRow As DataRow
+
+    '****************************************************************************
+    '*  PKF-Kontakt-Felder
+    '****************************************************************************
+    Public PersonnelCardDetailCommand As OleDb.OleDbCommand
+    Public PersonnelCardDetailAdapter As OleDb.OleDbDataAdapter
+    Public PersonnelCardDetailTable As DataTable
+    Public PersonnelCardDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public tPKID As Long        'ID
+    Public PersonnelCardEmployeeNumber As String    'Mandant
+    Public tPKSTORT As String    'Standort
+    Public PersonnelCardPersonNumber As String    'Personal-Nr.
+    Public tPKDATUM As Integer      'Datum
+    Public PersonnelCardType As String    'Typ
+    Public tPKBEMERK As String   'Bemerkung
+
+    '****************************************************************************
+    '*  PR-Daten (Pausentypen)
+    '****************************************************************************
+    Public ProjectCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The PR area declares only its command, adapter, table and row, with no typed field variables
+    ''' of its own.
+    ''' </summary>
+    Public ProjectAdapter As OleDb.OleDbDataAdapter
+    Public ProjectTable As DataTable
+    Public ProjectRow As DataRow
+
+    '****************************************************************************
+    '*  SO-Daten (Sonderart)                                   *
+    '****************************************************************************
+    Public SpecialOrderCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The SO area has a single set. All three of its typed fields are Strings, including the tSONR
+    ''' sequence.
+    ''' </summary>
+    Public SpecialOrderAdapter As OleDb.OleDbDataAdapter
+    Public SpecialOrderTable As DataTable
+    Public SpecialOrderRow As DataRow
+
+    '** Tabellenfelder **
+    Public tSONR As String        'LfdNr.
+    Public tSOBEZ As String       'Bezeichnung
+    Public tSOBULA As String       'Buchungslauf
+
+    '****************************************************************************
+    '*  SU-Daten (Sonderzuschläge)
+    '****************************************************************************
+    Public SuspensionCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The SU area has two independent sets.
+    ''' </summary>
+    Public SuspensionAdapter As OleDb.OleDbDataAdapter
+    Public SuspensionTable As DataTable
+    Public SuspensionRow As DataRow
+
+    '****************************************************************************
+    '*  SUF-Daten (Sonderzuschlag-Felder)
+    '****************************************************************************
+    Public SuspensionDetailCommand As OleDb.OleDbCommand
+    Public SuspensionDetailAdapter As OleDb.OleDbDataAdapter
+    Public SuspensionDetailTable As DataTable
+    Public SuspensionDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public tSUMANR As String       'Mandant
+    Public tSUSTORT As String       'Standort
+    Public tSUNR As String       'Sonderzuschlag
+    Public tSUBEZ As String       'Bezeichnung
+    Public tSUTRANSDAT As Date
+    ''' <summary>
+    ''' tSUDEAKTIV defaults to False, so an unloaded record reads as not deactivated.
+    ''' </summary>
+    Public tSUDEAKTIV As Boolean      'Deaktiviert
+
+    '****************************************************************************
+    '*  UA-Daten (Urlaubsanträge)
+    '****************************************************************************
+    Public LeaveEntitlementCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The UA area has two independent sets.
+    ''' </summary>
+    Public LeaveEntitlementAdapter As OleDb.OleDbDataAdapter
+    Public LeaveEntitlementTable As DataTable
+    Public LeaveEntitlementRow As DataRow
+
+    '****************************************************************************
+    '*  UAF-Daten (Urlaubsanträge-Felder)
+    '****************************************************************************
+    Public LeaveEntitlementDetailCommand As OleDb.OleDbCommand
+    Public LeaveEntitlementDetailAdapter As OleDb.OleDbDataAdapter
+    Public LeaveEntitlementDetailTable As DataTable
+    Public LeaveEntitlementDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public LeaveEntitlementSequence As Long      'LfdNr.
+    Public tUAMANR As String      'Mandant
+    Public tUASTORT As String      'Standort
+    Public LeaveEntitlementPersonNumber As String      'Personalnummer
+    ''' <summary>
+    ''' The from and to dates are Long, and their types, tUAURLTYP and tUASTATUS, are Byte. Those
+    ''' accept only 0 to 255, and any larger value throws OverflowException on assignment.
+    ''' </summary>
+    Public tUAVONDAT As Long      'Von-Datum
+    Public tUAVONTYP As Byte     'Von-Typ
+    Public tUABISDAT As Long      'Bis-Datum
+    Public tUABISTYP As Byte      'Bis-Typ
+    Public tUAURLTYP As Byte      'Urlaubs-Typ
+    Public tUASTATUS As Byte      'Status
+    Public LeaveEntitlementCreatedDate As Long      'Erfassungsdatum
+    Public tUABEARBDAT As Long      'Bearbeitungsdatum
+    Public tUAGENDAT As Long      'Genehmigungsdatum
+    Public tUAABGELDAT As Long      'Abgelehnt-Datum
+    ''' <summary>
+    ''' tUALOESCH is a Long like the date fields around it and starts at 0.
+    ''' </summary>
+    Public tUALOESCH As Long      'keine Löschung
+    Public tUABEMERK As String      'Bemerkung
+
+    '****************************************************************************
+    '*  ZM-Daten (Zeitmodelle)
+    '****************************************************************************
+    Public TimeModelCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The ZM area has two independent sets.
+    ''' </summary>
+    Public TimeModelAdapter As OleDb.OleDbDataAdapter
+    Public TimeModelTable As DataTable
+    Public TimeModelRow As DataRow
+
+    '****************************************************************************
+    '*  ZMF-Daten (Zeitmodelle-Felder)
+    '****************************************************************************
+    Public TimeModelDetailCommand As OleDb.OleDbCommand
+    Public TimeModelDetailAdapter As OleDb.OleDbDataAdapter
+    Public TimeModelDetailTable As DataTable
+    Public TimeModelDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public TimeModelSequence As Long        'Zeitmodell-Lfd-Nr.
+    Public TimeModelEmployeeNumber As String        'Mandant
+    Public tZMSTORT As String        'Standort
+    Public TimeModelNumber As String        'Zeitmodell-Nr.
+    Public TimeModelDescription As String        'Bezeichnung
+    Public TimeModelShortName As String        'Kurzbez.
+    ''' <summary>
+    ''' TimeModelWeekly and tZMSCHICHT are independent Booleans that default to False. Nothing here
+    ''' stops both from being True or both False.
+    ''' </summary>
+    Public TimeModelWeekly As Boolean        'Zeitmodell-Typ
+    Public tZMSCHICHT As Boolean        'Zeitmodell-Typ : n/a
+    Public TimeModelCardMinimum As Integer     'Mindest-pause : n/a
+    '****************************************************************************
+    '*  ZT-Daten (Zeitmodelle-Tage)                             *
+    '****************************************************************************
+    Public TimeModelScheduleCommand As OleDb.OleDbCommand
+    ''' <summary>
+    ''' The ZT area has two independent sets.
+    ''' </summary>
+    Public TimeModelScheduleAdapter As OleDb.OleDbDataAdapter
+    Public TimeModelScheduleTable As DataTable
+    Public TimeModelScheduleRow As DataRow
+
+    '****************************************************************************
+    '*  ZTF-Daten (Zeitmodelle-Tage-Felder)                              *
+    '****************************************************************************
+    Public TimeModelScheduleDetailCommand As OleDb.OleDbCommand
+    Public TimeModelScheduleDetailAdapter As OleDb.OleDbDataAdapter
+    Public TimeModelScheduleDetailTable As DataTable
+    Public TimeModelScheduleDetailRow As DataRow
+
+    '** Tabellenfelder **
+    Public TimeModelScheduleSequence As Long        'LfdNr.
+    Public TimeModelScheduleModelSequence As Long        'Zeitmodell-Lfd-Nr.
+    Public TimeModelScheduleDay As Integer        'Tag
+    ''' <summary>
+    ''' TimeModelScheduleDailyHours is a Double, unlike the Integer time fields around it, so it
+    ''' keeps fractional values.
+    ''' </summary>
+    Public TimeModelScheduleDailyHours As Double        'AZ in %
+    Public TimeModelScheduleAccountStart As Integer        'Anfang
+    Public TimeModelScheduleAccountEnd As Integer        'Ende
+    Public TimeModelScheduleStart As Integer        'Anfang
+    Public tZTEND As Integer        'Ende
+    Public TimeModelScheduleCardStart As Integer
+    Public tZTKAREND As Integer
+    ''' <summary>
+    ''' The three period groups share the type, start, end and total shape of the BookingCalendar
+    ''' periods, which allows a one-to-one copy per period.
+    ''' </summary>
+    Public TimeModelSchedulePeriod1Type As Integer        'Pausentyp I
+    Public TimeModelSchedulePeriod1Start As Integer        'P1-Anfang
+    Public tZTP1END As Integer        'P1-Ende
+    Public TimeModelSchedulePeriod1Total As Integer        'P1-Gesamt
+    Public TimeModelSchedulePeriod2Type As Integer        'Pausentyp 2
+    Public TimeModelSchedulePeriod2Start As Integer        'P2-Anfang
+    Public tZTP2END As Integer        'P2-Ende
+    Public TimeModelSchedulePeriod2Total As Integer        'P2-Gesamt
+    Public TimeModelSchedulePeriod3Type As Integer        'Pausentyp 3
+    Public TimeModelSchedulePeriod3Start As Integer        'P3-Anfang
+    Public tZTP3END As Integer        'P3-Ende
+    Public TimeModelSchedulePeriod3Total As Integer        'P3-Gesamt
+
+    ''' <summary>
+    ''' SharedCommandBuilder is Shared and created without an adapter, so its DataAdapter must be
+    ''' set before it can generate insert, update or delete commands. A command builder serves one
+    ''' adapter at a time: assigning it to another adapter from any instance detaches it from the
+    ''' previous one for all instances.
+    ''' </summary>
+    Public Shared SharedCommandBuilder As New OleDb.OleDbCommandBuilder
+
+End Class
+End Namespace

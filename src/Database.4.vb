@@ -1,0 +1,859 @@
+Option Explicit On
+Imports System.Data.OleDb
+Imports System.Windows.Forms
+
+Partial Public Class Database
+
+#Region "Class-Variablen"
+#Region "tblAccessControl"
+
+    ' Declare Command
+
+    ' Declare DataAdapter
+
+    ' Declare DataTable
+
+    ' Declare DataRows
+    Public AccountRow As DataRow
+
+    ' Declare und Init Command für SQL (XML-Files)
+
+    ' Declare DataAdapter für SQL (XML-Files)
+
+    ' Declare DataTable für SQL (XML-Files)
+
+    ' Declare DataTable-Felder
+    ' tblAccessControl
+    Public tACTYP As Byte
+    Public tACNAME As String
+    Public tACOBJ As Long
+    Public tACOFF As Boolean
+    Public tACAEN As Boolean
+    Public tACLOE As Boolean
+    Public AccountNew As Boolean
+    Public tACTEIL As Boolean
+    Public AccountPrinted As Boolean
+    Public tACEXP As Boolean
+
+#End Region
+
+#Region "tblKennwort"
+    ' Declare Command
+
+    ' Declare DataAdapter
+
+    ' Declare DataTable
+
+    ' Declare DataRows
+    Public CalendarWeekRow As DataRow
+
+    ' Declare und Init Command für SQL (XML-Files)
+
+    ' Declare DataAdapter für SQL (XML-Files)
+
+    ' Declare DataTable für SQL (XML-Files)
+
+    ' Declare DataTable-Felder
+    ' tblKennwort
+    Public CalendarWeekSequence As Int32
+    Public tKWNAME As String
+    Public CalendarWeekCode As String
+    Public CalendarWeekEmployeeNumber As String
+    Public tKWSTORT As String
+#End Region
+
+#Region "tblLizenz"
+    ' Declare Command
+
+    ' Declare DataAdapter
+
+    ' Declare DataTable
+
+    ' Declare DataRows
+    Public LicenseRow As DataRow
+
+    ' Declare DataTable-Felder
+    ' tblLizenz
+    Public LicenseKey As String
+#End Region
+
+#Region "tblStandort"
+    ' Declare Command
+
+    ' Declare DataAdapter
+
+    ' Declare DataTable
+
+    ' Declare DataRows
+    Public SpecialOrderRow As DataRow
+
+    ' Declare DataTable-Felder
+    ' tblStandort
+    Public tSONR As String
+    Public tSOBEZ As String
+    Public tSOBULA As String
+#End Region
+
+#Region "tblStempeluhr"
+    ' Declare Command
+
+    ' Declare DataAdapter
+
+    ' Declare DataTable
+
+    ' Declare DataRows
+    Public SuspensionRow As DataRow
+
+    ' Declare und Init Command für SQL (XML-Files)
+
+    ' Declare DataAdapter für SQL (XML-Files)
+
+    ' Declare DataTable für SQL (XML-Files)
+
+    ' Declare DataTable-Felder
+    ' tblStempeluhr
+    Public tSUMANR As String
+    Public tSUSTORT As String
+    Public tSUNR As String
+    Public tSUBEZ As String
+    Public tSUTRANSDAT As DateTime
+    Public tSUDEAKTIV As Boolean
+#End Region
+
+#Region "tblUrlaubsantrag"
+    ' Declare Command
+
+    ' Declare DataAdapter
+
+    ' Declare DataTable
+
+    ' Declare und Init Command für SQL (XML-Files)
+
+    ' Declare DataAdapter für SQL (XML-Files)
+
+    ' Declare DataTable für SQL (XML-Files)
+#End Region
+
+#Region "Commandbuilder"
+#End Region
+#End Region
+
+#Region "SUBs und FUNCTIONs tblAccessControl"
+    '********************************************************************************************************
+    '* FUNCTION     :   tACFIND()
+    '* USE          :   Öffnet die DB tblAccessControl mit tACREADalle Datensätze und liest den passenden
+    '*                  AccessControll-Datensatzes
+    '********************************************************************************************************
+    Public Function tAC_FIND() As Boolean
+        Try
+            '  Datenrow finden
+            AccountRow = AccountTable.Rows.Find(New Object() {2, strPcUSER, lngPcOBJNR})
+
+            'Wenn Datensatz gefunden wurde dann
+            If Not AccountRow Is Nothing Then
+                tACTYP = CByte(AccountRow.Item("ACTYP"))
+                tACNAME = CStr(AccountRow.Item("ACNAME"))
+                tACOBJ = CInt(AccountRow.Item("ACOBJEKT"))
+                tACOFF = CBool(AccountRow.Item("ACOFF"))
+                tACAEN = CBool(AccountRow.Item("ACAEN"))
+                tACLOE = CBool(AccountRow.Item("ACLOE"))
+                AccountNew = CBool(AccountRow.Item("ACNEU"))
+                tACTEIL = CBool(AccountRow.Item("ACTEIL"))
+                AccountPrinted = CBool(AccountRow.Item("ACDRU"))
+                tACEXP = CBool(AccountRow.Item("ACEXP"))
+            Else
+                'Kein Komplett-Zugriff vorhanden
+                tACOFF = True
+                tACAEN = True
+                tACLOE = True
+                AccountNew = True
+                tACTEIL = True
+                AccountPrinted = True
+                tACEXP = True
+            End If
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblAccessControl_FIND: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+    End Function
+    '********************************************************************************************************
+    '* FUNCTION     :   tACREAD()
+    '* USE          :   Öffnet die DB töblAccessControl
+    '* CALLED FROM  :   clsMAIN.itERSTELLE_UA
+    '********************************************************************************************************
+    Public Function tAC_READ() As Boolean
+        Try
+            AccountTable.Clear()
+
+            '  tblAccessControl-Command initialisieren
+            With AccountCommand
+                .Connection = FileConnection
+                .CommandText = "tblAccessControl"
+                .CommandType = System.Data.CommandType.TableDirect
+            End With
+
+            '  tblAccessControl-DatenAdapter initialisieren
+            With AccountAdapter
+                .SelectCommand = AccountCommand
+            End With
+            AccountAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+
+            '  Datenrows initialisieren
+            AccountAdapter.Fill(AccountTable)
+            ' Primary Key dritt Part
+            AccountTable.PrimaryKey = New DataColumn() {AccountTable.Columns("ACTYP"), AccountTable.Columns("ACNAME"), AccountTable.Columns("ACOBJEKT")}
+
+            '  Datenrow finden
+            AccountRow = AccountTable.Rows.Find(New Object() {2, strPcUSER, lngPcOBJNR})
+
+            'Wenn Datensatz gefunden wurde dann
+            If Not AccountRow Is Nothing Then
+                tACTYP = CByte(AccountRow.Item("ACTYP"))
+                tACNAME = CStr(AccountRow.Item("ACNAME"))
+                tACOBJ = CInt(AccountRow.Item("ACOBJEKT"))
+                tACOFF = CBool(AccountRow.Item("ACOFF"))
+                tACAEN = CBool(AccountRow.Item("ACAEN"))
+                tACLOE = CBool(AccountRow.Item("ACLOE"))
+                AccountNew = CBool(AccountRow.Item("ACNEU"))
+                tACTEIL = CBool(AccountRow.Item("ACTEIL"))
+                AccountPrinted = CBool(AccountRow.Item("ACDRU"))
+                tACEXP = CBool(AccountRow.Item("ACEXP"))
+            Else
+                'Kein Komplett-Zugriff vorhanden, deshalb alles freigeben
+                tACOFF = True
+                tACAEN = True
+                tACLOE = True
+                AccountNew = True
+                tACTEIL = True
+                AccountPrinted = True
+                tACEXP = True
+            End If
+
+            AccountCommand.Dispose()
+            AccountAdapter.Dispose()
+            AccountTable.Clear()
+            AccountTable.Dispose()
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblAccessControl_FIND: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+    End Function
+    '********************************************************************************************************
+    '* FUNCTION     :   tACOPEN_SQL()
+    '* USE          :   Öffnet eine XML-SQL-Datei
+    '* CALLED FROM  :   clsAC.acPRO_change()
+    '********************************************************************************************************
+    Public Function tAC_OPEN_SQL() As Boolean
+
+        Try
+            AccountDetailTable.Clear()
+
+            '  tblAccessControl-DatenAdapter initialisieren
+            With AccountDetailAdapter
+                .SelectCommand = AccountDetailCommand
+            End With
+
+            '  Datenrows initialisieren
+            AccountDetailAdapter.Fill(AccountDetailTable)
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblAccessControl_OPEN_SQL: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+
+    End Function
+    '********************************************************************************************************
+    '* FUNCTION     :   tACUPDATE()
+    '* USE          :   Schreibt die Änderungen in tblAccessControl zurück
+    '********************************************************************************************************
+    Public Function tAC_UPDATE() As Boolean
+        Try
+            SharedCommandBuilder = New OleDbCommandBuilder(AccountAdapter)
+            AccountAdapter.Update(AccountTable)
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblAccessControl_UPDATE: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+    End Function
+
+    '********************************************************************************************************
+    '* FUNCTION     :   tACCLOSE
+    '* USE          :   Löscht alle Zugriffe auf tblAccessControl
+    '* CALLED FROM  :   clsAC.Class_Terminate
+    '********************************************************************************************************
+    Public Function tAC_CLOSE() As Boolean
+
+        Try
+            '  Schließt alle Zugriffe 
+            AccountCommand.Dispose()
+            AccountAdapter.Dispose()
+            AccountTable.Clear()
+            AccountTable.Dispose()
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblAccessControl_CLOSE: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+
+    End Function
+
+#End Region
+
+#Region "SUBs und FUNCTIONs tblLizenz"
+    '********************************************************************************************************
+    '* FUNCTION     :   tLZOPEN
+    '* USE          :   Öffnet die DB tblLizenzen
+    '* CALLED FROM  :   clsLZ.Class_Terminate
+    '********************************************************************************************************
+    Public Function tLZ_OPEN() As Boolean
+
+
+        Try
+
+            '  tblLizenz-Command initialisieren
+            With LicenseCommand
+                .Connection = FileConnection
+                .CommandText = "tblLizenz"
+                .CommandType = System.Data.CommandType.TableDirect
+            End With
+
+            '  tblLizenz-DatenAdapter initialisieren
+            With LicenseAdapter
+                .SelectCommand = LicenseCommand
+            End With
+            LicenseAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+
+            '  Datenrows initialisieren
+            LicenseAdapter.Fill(LicenseTable)
+
+            '  Datenrow finden
+            LicenseRow = LicenseTable.Rows.Find(1)
+
+            'Wenn Datensatz gefunden wurde dann
+            If Not LicenseRow Is Nothing Then
+                If LicenseRow("LIZENZ") Is DBNull.Value Then
+                    LicenseKey = ""
+                Else
+                    LicenseKey = CStr(LicenseRow.Item("LIZENZ"))
+                End If
+            End If
+
+            LicenseCommand.Dispose()
+            LicenseAdapter.Dispose()
+
+            LicenseTable.Clear()
+            LicenseTable.Dispose()
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblLizenz_OPEN: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+    End Function
+
+
+#End Region
+
+#Region "SUBs und FUNCTIONs tblKennwort"
+    '********************************************************************************************************
+    '* FUNCTION     :   tKWOPEN
+    '* USE          :   Öffnet die DB tblKennwort
+    '* CALLED FROM  :   clsKW.kwPRO_change
+    '********************************************************************************************************
+    Public Function tKW_OPEN() As Boolean
+
+        Try
+            CalendarWeekTable.Clear()
+
+            '  tblKennwort-Command initialisieren
+            With CalendarWeekCommand
+                .Connection = FileConnection
+                .CommandText = "tblKennwort"
+                .CommandType = System.Data.CommandType.TableDirect
+            End With
+
+            '  tblKennwort-DatenAdapter initialisieren
+            With CalendarWeekAdapter
+                .SelectCommand = CalendarWeekCommand
+            End With
+            CalendarWeekAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+
+            '  Datenrows initialisieren
+            CalendarWeekAdapter.Fill(CalendarWeekTable)
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblKennwort_OPEN: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+
+    End Function
+    '********************************************************************************************************
+    '* FUNCTION     :   tKWOPEN_SQL()
+    '* USE          :   Öffnet eine XML-SQL-Datei
+    '* CALLED FROM  :   clsKW.kwPRO_change, clsKW.kwPRO_WKA_DA
+    '********************************************************************************************************
+    Public Function tKW_OPEN_SQL() As Boolean
+        CalendarWeekDetailTable.Clear()
+        CalendarWeekDetailCommand = CRECOMM(strPcSQL)
+        Try
+            '  tblKennwort-DatenAdapter initialisieren
+            With CalendarWeekDetailAdapter
+                .SelectCommand = CalendarWeekDetailCommand
+            End With
+
+            '  Datenrows initialisieren
+            CalendarWeekDetailAdapter.Fill(CalendarWeekDetailTable)
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblKennwort_OPEN_SQL: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+    End Function
+    '********************************************************************************************************
+    '* FUNCTION     :   tKWUPDATE()
+    '* USE          :   Schreibt die Änderungen in tblKennwort zurück
+    '********************************************************************************************************
+    Public Function tKW_UPDATE() As Boolean
+        Try
+            SharedCommandBuilder = New OleDbCommandBuilder(CalendarWeekAdapter)
+            CalendarWeekAdapter.Update(CalendarWeekTable)
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblKennwort_UPDATE: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+    End Function
+    '********************************************************************************************************
+    '* FUNCTION     :   tKWFIND
+    '* USE          :   Liest den Kennwort-Datensatz
+    '* CALLED FROM  :   clsKW.kwPRO_change
+    '********************************************************************************************************
+    Public Function tKW_FIND() As Boolean
+
+        Try
+
+            '  Datenrow finden
+            CalendarWeekRow = CalendarWeekTable.Rows.Find(New Object() {CStr(tKWNAME)})
+
+            'Wenn Datensatz gefunden wurde dann
+            If Not CalendarWeekRow Is Nothing Then
+                CalendarWeekSequence = CInt(CalendarWeekRow.Item("KWLFDNR"))
+                tKWNAME = CalendarWeekRow.Item("KWNAME").ToString
+                CalendarWeekCode = CalendarWeekRow.Item("KWKENN").ToString
+                CalendarWeekEmployeeNumber = CalendarWeekRow.Item("KWMANR").ToString
+                tKWSTORT = CalendarWeekRow.Item("KWSTORT").ToString
+            Else
+                CalendarWeekSequence = 0
+                tKWNAME = ""
+                CalendarWeekCode = ""
+                CalendarWeekEmployeeNumber = ""
+                tKWSTORT = ""
+            End If
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblKennwort_FIND: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
+            Return False
+        End Try
+    End Function
+    '********************************************************************************************************
+    '* FUNCTION     :   tKWCLOSE
+    '* USE          :   Löscht alle Zugriffe auf tblKennwort
+    '* CALLED FROM  :   clsKW.kwPRO_change, clsKW.kwPRO_WKA_DA
+    '********************************************************************************************************
+    Public Function tKW_CLOSE() As Boolean
+
+        Try
+            '  Schließt alle Zugriffe 
+            CalendarWeekCommand.Dispose()
+            CalendarWeekAdapter.Dispose()
+            CalendarWeekTable.Clear()
+            CalendarWeekTable.Dispose()
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblKennwort_CLOSE: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
+            Return False
+        End Try
+    End Function
+
+#End Region
+
+#Region "SUBs und FUNCTIONs tblStandort"
+    '********************************************************************************************************
+    '* FUNCTION     :   tSOOPEN
+    '* USE          :   Öffnet die DB tblStandort
+    '* CALLED FROM  :   clsSO.Class_Initialize
+    '********************************************************************************************************
+    Public Function tSO_OPEN() As Boolean
+
+        Try
+
+            '  tblStandort-Command initialisieren
+            With SpecialOrderCommand
+                .Connection = FileConnection
+                .CommandText = "tblStandort"
+                .CommandType = System.Data.CommandType.TableDirect
+            End With
+
+            '  tblStandort-DatenAdapter initialisieren
+            With SpecialOrderAdapter
+                .SelectCommand = SpecialOrderCommand
+            End With
+            SpecialOrderAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+
+            '  Datenrows initialisieren
+            SpecialOrderAdapter.Fill(SpecialOrderTable)
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblStandort_OPEN: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
+            Return False
+        End Try
+    End Function
+    '********************************************************************************************************
+    '* FUNCTION     :   tSOCLOSE
+    '* USE          :   Löscht alle Zugriffe auf tblStandort
+    '* CALLED FROM  :   clsSO.Class_Terminate
+    '********************************************************************************************************
+    Public Function tSO_CLOSE() As Boolean
+
+        Try
+            '  Schließt alle Zugriffe 
+            SpecialOrderCommand.Dispose()
+            SpecialOrderAdapter.Dispose()
+            SpecialOrderTable.Clear()
+            SpecialOrderTable.Dispose()
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblStandort_CLOSE: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
+            Return False
+        End Try
+    End Function
+    '********************************************************************************************************
+    '* FUNCTION     :   tSOUPDATE()
+    '* USE          :   Schreibt die Änderungen in tblStandort zurück
+    '********************************************************************************************************
+    Public Function tSO_UPDATE() As Boolean
+        Try
+            SharedCommandBuilder = New OleDbCommandBuilder(SpecialOrderAdapter)
+            SpecialOrderAdapter.Update(SpecialOrderTable)
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblStandort_UPDATE: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+    End Function
+    '********************************************************************************************************
+    '* FUNCTION     :   tSOFIND
+    '* USE          :   Liest den Standort-Datensatz
+    '* CALLED FROM  :   clsSO.Class_Initialize
+    '********************************************************************************************************
+    Public Function tSO_FIND() As Boolean
+
+        Try
+            tSOBEZ = ""
+            '  Datenrow finden
+            SpecialOrderRow = SpecialOrderTable.Rows.Find(CStr(tSONR))
+
+            'Wenn Datensatz gefunden wurde dann
+            If Not SpecialOrderRow Is Nothing Then
+                If Not SpecialOrderRow.Item("SOBEZ") Is DBNull.Value Then
+                    tSOBEZ = CStr(SpecialOrderRow.Item("SOBEZ"))
+                Else
+                    tSOBEZ = "F E H L T"
+                End If
+                If Not SpecialOrderRow.Item("SOBULA") Is DBNull.Value Then
+                    tSOBULA = CStr(SpecialOrderRow.Item("SOBULA"))
+                Else
+                    tSOBULA = "XX"
+                End If
+            End If
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblStandort_FIND: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+    End Function
+
+#End Region
+
+#Region "SUBs und FUNCTIONs tblStempeluhr"
+    '********************************************************************************************************
+    '* FUNCTION     :   tSUOPEN
+    '* USE          :   Öffnet die DB tblStempeluhr
+    '* CALLED FROM  :   clsSU.suPRO_change, clsSU.suPRO_WSU_WSU
+    '********************************************************************************************************
+    Public Function tSU_OPEN() As Boolean
+
+        Try
+
+            '  tblStempeluhr-Command initialisieren
+            With SuspensionCommand
+                .Connection = FileConnection
+                .CommandText = "tblStempeluhr"
+                .CommandType = System.Data.CommandType.TableDirect
+            End With
+
+            '  tblStempeluhr-DatenAdapter initialisieren
+            With SuspensionAdapter
+                .SelectCommand = SuspensionCommand
+            End With
+            SuspensionAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+
+            '  Datenrows initialisieren
+            SuspensionAdapter.Fill(SuspensionTable)
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblStempeluhr_OPEN: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+    End Function
+    '********************************************************************************************************
+    '* FUNCTION     :   tSUOPEN_SQL()
+    '* USE          :   Öffnet eine XML-SQL-Datei
+    '* CALLED FROM  :   clsSU.suPRO_change, clsSU.suPRO_WSU_WSU
+    '********************************************************************************************************
+    Public Function tSU_OPEN_SQL() As Boolean
+
+        SuspensionDetailCommand = CRECOMM(strPcSQL, strPcMANR, strPcSTORT)
+        SuspensionDetailTable.Clear()
+
+        Try
+            '  tblStempeluhr-DatenAdapter initialisieren
+            With SuspensionDetailAdapter
+                .SelectCommand = SuspensionDetailCommand
+            End With
+
+            '  Datenrows initialisieren
+            SuspensionDetailAdapter.Fill(SuspensionDetailTable)
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblStempeluhr_OPEN_SQL: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+    End Function
+    '********************************************************************************************************
+    '* FUNCTION     :   tSUFIND
+    '* USE          :   Liest den gewünschten Datensatz
+    '********************************************************************************************************
+    Public Function tSU_FIND() As Boolean
+
+        Try
+            '  Datenrow finden
+            SuspensionRow = SuspensionTable.Rows.Find(New Object() {CStr(tSUNR)})
+
+            'Wenn Datensatz gefunden wurde dann
+            If Not SuspensionRow Is Nothing Then
+                tSUMANR = SuspensionRow.Item("SUMANR").ToString
+                tSUSTORT = SuspensionRow.Item("SUSTORT").ToString
+                If Not SuspensionRow.Item("SUBEZ") Is DBNull.Value Then
+                    tSUBEZ = CStr(SuspensionRow.Item("SUBEZ"))
+                Else
+                    tSUBEZ = "F E H L T"
+                End If
+                If Not SuspensionRow.Item("SUTRANSDAT") Is DBNull.Value Then
+                    tSUTRANSDAT = CDate(SuspensionRow.Item("SUTRANSDAT"))
+                Else
+                    tSUTRANSDAT = Nothing
+                End If
+                If CBool(SuspensionRow.Item("SUDEAKTIV")) = True Then
+                    tSUDEAKTIV = True
+                Else
+                    tSUDEAKTIV = False
+                End If
+            Else
+                tSUNR = ""
+                tSUBEZ = ""
+                tSUTRANSDAT = Nothing
+                tSUDEAKTIV = False
+            End If
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblStempeluhr_FIND: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
+            Return False
+        End Try
+    End Function
+    '********************************************************************************************************
+    '* FUNCTION     :   tSUUPDATE()
+    '* USE          :   Schreibt die Änderungen in tblStempeluhr zurück
+    '********************************************************************************************************
+    Public Function tSU_UPDATE() As Boolean
+        Try
+            SharedCommandBuilder = New OleDbCommandBuilder(SuspensionAdapter)
+            SuspensionAdapter.Update(SuspensionTable)
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblStempeluhr_UPDATE: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
+            Return False
+        End Try
+    End Function
+    '********************************************************************************************************
+    '* FUNCTION     :   tSUCLOSE
+    '* USE          :   Löscht alle Zugriffe auf tblStempeluhr
+    '* CALLED FROM  :   clsSU.suPRO_change, clsSU.suPRO_WSU_WSU
+    '********************************************************************************************************
+    Public Function tSU_CLOSE() As Boolean
+
+        Try
+            '  Schließt alle Zugriffe 
+            SuspensionCommand.Dispose()
+            SuspensionAdapter.Dispose()
+            SuspensionTable.Clear()
+            SuspensionTable.Dispose()
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblStempeluhr_CLOSE: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
+            Return False
+        End Try
+    End Function
+#End Region
+
+#Region "SUBs und FUNCTIONs tblUrlaubsantrag"
+    '********************************************************************************************************
+    '* FUNCTION     :   tUAOPEN()
+    '* USE          :   Öffnet die DB töblUrlaubsantrag
+    '* CALLED FROM  :   clsUA.uaPRO_change
+    '********************************************************************************************************
+    Public Function tUA_OPEN() As Boolean
+        Try
+
+            '  tblUrlaubsantrag-Command initialisieren
+            With LeaveEntitlementCommand
+                .Connection = FileConnection
+                .CommandText = "tblUrlaubsantrag"
+                .CommandType = System.Data.CommandType.TableDirect
+            End With
+
+            '  tblUrlaubsantrag-DatenAdapter initialisieren
+            With LeaveEntitlementAdapter
+                .SelectCommand = LeaveEntitlementCommand
+            End With
+            LeaveEntitlementAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+
+            '  Datenrows initialisieren
+            LeaveEntitlementAdapter.Fill(LeaveEntitlementTable)
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblUrlaubsantrag_OPEN: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+    End Function
+    '********************************************************************************************************
+    '* FUNCTION     :   tUAOPEN_SQL()
+    '* USE          :   Öffnet eine XML-SQL-Datei
+    '* CALLED FROM  :   clsUA.uaPRO_Change
+    '********************************************************************************************************
+    Public Function tUA_OPEN_SQL() As Boolean
+
+        LeaveEntitlementDetailTable.Clear()
+
+        Try
+            '  tblUrlaubsantrag-DatenAdapter initialisieren
+            With LeaveEntitlementDetailAdapter
+                .SelectCommand = LeaveEntitlementDetailCommand
+            End With
+
+            '  Datenrows initialisieren
+            LeaveEntitlementDetailAdapter.Fill(LeaveEntitlementDetailTable)
+
+            Return True
+        Catch ex As Exception
+            strPcERRMES = "QTMEXC10/Error tblUrlaubsantrag_OPEN_SQL: " & ex.Message & vbLf &
+                       "Reason: " & Right(ex.StackTrace, 50) & vbLf &
+                       "Source: " & ex.Source
+            MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
+        End Try
+
+    End Function
+
+#End Region
+
+End Class
