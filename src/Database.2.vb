@@ -647,10 +647,5 @@ Partial Public Class Database
         End Try
     End Function
 
-    ''' <summary>
-    ''' Shared across all Database instances, so the updates of every instance replace the same
-    ''' builder reference.
-    ''' </summary>
-    Public Shared SharedCommandBuilder As OleDbCommandBuilder
 
 End Class

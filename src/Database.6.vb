@@ -15,12 +15,6 @@ Partial Public Class Database
     ' D A T E N B A N K - D E K L A R A T I O N E N   L O K A L   ( I M   P R O G R A M M O R D N E R )
     '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
 
-    ''' <summary>
-    ''' Shared, so every Database instance uses this one connection for the local settings table;
-    ''' tLE_OPEN binds ServiceCommand to it, while the other tables go through the per-instance
-    ''' FileConnection.
-    ''' </summary>
-    Public Shared LocalConnection As System.Data.OleDb.OleDbConnection      ' Connection zu tblEinstellungen
 
     'Table tblEinstellungen
     ''' <summary>

@@ -11,16 +11,16 @@ Partial Public Class Database
     ''' all run through it. DB_OPEN never opens it, so each Fill opens it and closes it again,
     ''' because Fill does this for a closed connection.
     ''' </summary>
-    Private FileConnection As New OleDbConnection
+    Public FileConnection As New OleDbConnection
     ''' <summary>
     ''' Connection to the QTMMES database. DB_OPEN opens it and leaves it open, so the message and
     ''' caption fills run on a connection that is already open and leave it open.
     ''' </summary>
-    Private MessageConnection As New OleDbConnection
+    Public MessageConnection As New OleDbConnection
     ''' <summary>
     ''' Connection to the QTMTMP database. Only commands built by CRECOMM_TMP use it.
     ''' </summary>
-    Private conTMP As New OleDbConnection
+    Public conTMP As New OleDbConnection
 
     '//////// tblMessage //////////////////////////
     Private _messageCommand As New OleDbCommand
@@ -144,7 +144,7 @@ Partial Public Class Database
     Private OrderDetailTable As New DataTable
     Private BookingCalendarCommand As New OleDbCommand
     Private BookingCalendarAdapter As New OleDbDataAdapter
-    Private BookingCalendarTable As New DataTable
+    Public BookingCalendarTable As New DataTable
     Private BookingCalendarDetailCommand As New OleDbCommand
     Private BookingCalendarDetailAdapter As New OleDbDataAdapter
     Private BookingCalendarDetailTable As New DataTable
@@ -195,16 +195,16 @@ Partial Public Class Database
     Private MonthlySummaryTable As New DataTable
     Private ProfileCommand As New OleDbCommand
     Private ProfileAdapter As New OleDbDataAdapter
-    Private ProfileTable As New DataTable
+    Public ProfileTable As New DataTable
     Private ProfileDetailCommand As New OleDbCommand
     Private ProfileDetailAdapter As New OleDbDataAdapter
     Private ProfileDetailTable As New DataTable
     Private PersonCommand As New OleDbCommand
     Private PersonAdapter As New OleDbDataAdapter
-    Private PersonTable As New DataTable
+    Public PersonTable As New DataTable
     Private PersonDetailCommand As New OleDbCommand
     Private PersonDetailAdapter As New OleDbDataAdapter
-    Private PersonDetailTable As New DataTable
+    Public PersonDetailTable As New DataTable
     Private PersonNoteCommand As New OleDbCommand
     Private PersonNoteAdapter As New OleDbDataAdapter
     Private PersonNoteTable As New DataTable
@@ -216,7 +216,7 @@ Partial Public Class Database
     Private PersonnelCardDetailTable As New DataTable
     Private ProjectCommand As New OleDbCommand
     Private ProjectAdapter As New OleDbDataAdapter
-    Private ProjectTable As New DataTable
+    Public ProjectTable As New DataTable
     Private SpecialOrderCommand As New OleDbCommand
     Private SpecialOrderAdapter As New OleDbDataAdapter
     Private SpecialOrderTable As New DataTable
@@ -228,10 +228,10 @@ Partial Public Class Database
     Private SuspensionDetailTable As New DataTable
     Private LeaveEntitlementCommand As New OleDbCommand
     Private LeaveEntitlementAdapter As New OleDbDataAdapter
-    Private LeaveEntitlementTable As New DataTable
-    Private LeaveEntitlementDetailCommand As New OleDbCommand
+    Public LeaveEntitlementTable As New DataTable
+    Public LeaveEntitlementDetailCommand As New OleDbCommand
     Private LeaveEntitlementDetailAdapter As New OleDbDataAdapter
-    Private LeaveEntitlementDetailTable As New DataTable
+    Public LeaveEntitlementDetailTable As New DataTable
     Private TimeModelCommand As New OleDbCommand
     Private TimeModelAdapter As New OleDbDataAdapter
     Private TimeModelTable As New DataTable

@@ -2,31 +2,12 @@ Option Strict Off
 Option Explicit On
 
 Imports QTMEXC10
-Namespace Global.DataAccess
 Partial Public Class Database
     '****************************************************************************
     '*  QS-Daten                                                                *
     '****************************************************************************
-    Public Shared strCONFIL As String
-    ''' <summary>
-    ''' strCONLOC and the other strCON fields are Shared, so there is one value per process. Setting
-    ''' one through any Database instance changes it for every other instance, including instances
-    ''' created later. Until code assigns them, each holds Nothing.
-    ''' </summary>
-    Public Shared strCONLOC As String
-    Public Shared strCONMES As String
-    Public Shared strCONTMP As String
     Public Shared strCONPWD As String
     Public Shared strABC As String
-    ''' <summary>
-    ''' FileConnection, MessageConnection and conTMP are instance fields declared without New. In a
-    ''' fresh Database each is Nothing until code assigns a connection, so opening one or attaching
-    ''' a command to it before that raises a NullReferenceException. Every instance keeps its own
-    ''' three references.
-    ''' </summary>
-    Public FileConnection As OleDb.OleDbConnection
-    Public MessageConnection As OleDb.OleDbConnection
-    Public conTMP As OleDb.OleDbConnection
     ''' <summary>
     ''' LocalConnection is Shared and built when the class is first used, so every Database instance
     ''' works on the same OleDbConnection object. Open, Close and ConnectionString changes made
@@ -41,78 +22,20 @@ Partial Public Class Database
     ''' Nothing.
     ''' </summary>
     Dim strCFGPATH As String
-    Dim strZTWERT As String
     '****************************************************************************
     '*  MES-Daten                                                               *
     '****************************************************************************
-    Private _messageCommand As OleDb.OleDbCommand
-    Private _messageAdapter As OleDb.OleDbDataAdapter
-    Private _mesTable As DataTable
-    ''' <summary>
-    ''' A DataRow reference stays bound to the table it came from. If _mesTable is later replaced by
-    ''' a new DataTable, _mesRow still points at a row of the old table until it is assigned again.
-    ''' </summary>
-    Private _mesRow As DataRow
     '** Tabellenfelder **
-    Public tMESOBJ As String
-    ''' <summary>
-    ''' These are String fields, while the object numbers elsewhere in this class (CaptionObject,
-    ''' ObjectNumber, ServiceObjectNumber) are Long. Under Option Strict Off, comparing a String
-    ''' with a Long converts the text to a number and throws InvalidCastException when the text is
-    ''' alphabetic.
-    ''' </summary>
-    Public tMESNR As String
-    Public tMESTYP As String
-    Public tMESHED As String
-    Public tMESTX As String
-    ''' <summary>
-    ''' The eight Boolean fields here are separate and default to False. A new instance reports
-    ''' every one as False until a record is copied in, and nothing in these declarations stops
-    ''' several of them being True together.
-    ''' </summary>
-    Public tMESYES As Boolean
-    Public tMESNO As Boolean
-    Public tMESCAN As Boolean
-    Public tMESOK As Boolean
-    Public tMESSFY As Boolean
-    Public tMESSFN As Boolean
-    Public tMESSFC As Boolean
-    Public tMESSFO As Boolean
-    ''' <summary>
-    ''' tMESSEC is an Integer and starts at 0 until it is assigned.
-    ''' </summary>
-    Public tMESSEC As Integer
 
     '****************************************************************************
     '*  CAPT-Daten                                                              *
     '****************************************************************************
-    Private _captionCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The caption set is also Private, so only members of Database can run its command or read its
-    ''' row.
-    ''' </summary>
-    Private _captionAdapter As OleDb.OleDbDataAdapter
-    Private _captionTable As DataTable
-    Private _captionRow As DataRow
 
     '** Tabellenfelder **
-    Public CaptionObject As Long        'Objekt
-    Public tCANR As Integer             'LfdNr.
-    Public tCALNG As String             'Sprache
-    Public CaptionHelp As String        'Hilfstext
-    Public tCACAP As String             'Caption-Text
 
     '****************************************************************************
     '*  LAND-Daten                                                              *
     '****************************************************************************
-    Public CountryCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' From here on most areas declare their command, adapter, table and row as Public. Any caller
-    ''' can replace CountryTable or CountryRow, so code that reads them cannot assume they still
-    ''' hold what was last loaded into them.
-    ''' </summary>
-    Public CountryAdapter As OleDb.OleDbDataAdapter
-    Public CountryTable As DataTable
     Public CountryRow As DataRow
 
     '** Tabellenfelder **
@@ -127,9 +50,6 @@ Partial Public Class Database
     '****************************************************************************
     '*  BLAND-Daten                                                             *
     '****************************************************************************
-    Public BundeslandCommand As OleDb.OleDbCommand
-    Public BundeslandAdapter As OleDb.OleDbDataAdapter
-    Public BundeslandTable As DataTable
     ''' <summary>
     ''' StateRow is the row field of the Bundesland set, even though its name differs from
     ''' BundeslandCommand, BundeslandAdapter and BundeslandTable.
@@ -143,9 +63,6 @@ Partial Public Class Database
     '****************************************************************************
     '*  MEN-Daten                                                              *
     '****************************************************************************
-    Public MenuCommand As OleDb.OleDbCommand
-    Public MenuAdapter As OleDb.OleDbDataAdapter
-    Public MenuTable As DataTable
     Public MenuRow As DataRow
 
     '** Tabellenfelder **
@@ -163,12 +80,6 @@ Partial Public Class Database
     '*  OBJ-Daten                                                           *
     '****************************************************************************
     '** Tabellenfelder **
-    Public ObjectCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The object area has one command, adapter, table and row and no second detail set.
-    ''' </summary>
-    Public ObjectAdapter As OleDb.OleDbDataAdapter
-    Public ObjectTable As DataTable
     Public ObjectRow As DataRow
 
     ''' <summary>
@@ -182,13 +93,6 @@ Partial Public Class Database
     '****************************************************************************
     '*  PAR-Daten                                                           *
     '****************************************************************************
-    Private _parameterCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The parameter set is Private, like the message and caption sets, so its table and row are
-    ''' reachable only from members of Database.
-    ''' </summary>
-    Private _parameterAdapter As OleDb.OleDbDataAdapter
-    Private _parameterTable As DataTable
     Private _parameterRow As DataRow
 
     Public ParameterSequence As Long
@@ -226,14 +130,6 @@ Partial Public Class Database
     '****************************************************************************
     '*  Bediener-Daten                                                          *
     '****************************************************************************
-    Private _bookingCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The command, adapter, table and row of the Bediener section are Private, yet the typed
-    ''' fields that follow are Public. Outside code can read and set the field values but cannot
-    ''' reach the table they come from.
-    ''' </summary>
-    Private _bookingAdapter As OleDb.OleDbDataAdapter
-    Private _bookingTable As DataTable
     Private _bookingRow As DataRow
 
     '** Tabellenfelder **
@@ -292,12 +188,6 @@ Partial Public Class Database
     '****************************************************************************
     '*  Buchungs-Daten                                                          *
     '****************************************************************************
-    Private _bookingPositionCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The booking-position set is Private, like the booking set above it.
-    ''' </summary>
-    Private _bookingPositionAdapter As OleDb.OleDbDataAdapter
-    Private _bookingPositionTable As DataTable
     Private _bookingPositionRow As DataRow
 
     ''' <summary>
@@ -317,32 +207,12 @@ Partial Public Class Database
     '****************************************************************************
     '*  LET-Daten                                                               *
     '****************************************************************************
-    Public ServiceCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The service area keeps five independent free-text String fields, each of which is Nothing
-    ''' until assigned.
-    ''' </summary>
-    Public ServiceAdapter As OleDb.OleDbDataAdapter
-    Public ServiceTable As DataTable
-    Public ServiceRow As DataRow
 
     '** Tabellenfelder **
-    Public ServiceObjectNumber As Long     'Objekt Nr..
-    Public ServiceField1 As String    'Freitext 1
-    Public ServiceField2 As String    'Freitext 2
-    Public ServiceField3 As String    'Freitext 3
-    Public ServiceField4 As String    'Freitext 4
-    Public ServiceField5 As String    'Freitext 5
 
     '****************************************************************************
     '*  LP-Daten                                                                *
     '****************************************************************************
-    Private _workPlanCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The work-plan set is Private, while its typed fields are Public.
-    ''' </summary>
-    Private _workPlanAdapter As OleDb.OleDbDataAdapter
-    Private _workPlanTable As DataTable
     Private _workPlanRow As DataRow
 
     '** Tabellenfelder **
@@ -370,22 +240,11 @@ Partial Public Class Database
     '****************************************************************************
     '*  AK-Daten                                                           *
     '****************************************************************************
-    Public ClockInCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' This area has two complete sets, ClockIn and ClockInDetail, each with its own command,
-    ''' adapter, table and row. Filling or changing one table leaves the other untouched. The same
-    ''' two-set layout repeats for most areas below.
-    ''' </summary>
-    Public ClockInAdapter As OleDb.OleDbDataAdapter
-    Public ClockInTable As DataTable
     Public ClockInRow As DataRow
 
     '****************************************************************************
     '*  AKF-Daten (Arbeitskonto-Felder)                                         *
     '****************************************************************************
-    Public ClockInDetailCommand As OleDb.OleDbCommand
-    Public ClockInDetailAdapter As OleDb.OleDbDataAdapter
-    Public ClockInDetailTable As DataTable
     Public ClockInDetailRow As DataRow
 
     '** Tabellenfelder **
@@ -402,21 +261,11 @@ Partial Public Class Database
     '****************************************************************************
     '*  AM-Daten                                           *
     '****************************************************************************
-    Public MonthlyAttendanceCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The monthly-attendance area again has two independent sets, with its typed fields after the
-    ''' detail set.
-    ''' </summary>
-    Public MonthlyAttendanceAdapter As OleDb.OleDbDataAdapter
-    Public MonthlyAttendanceTable As DataTable
     Public MonthlyAttendanceRow As DataRow
 
     '****************************************************************************
     '*  AMF-Felder                                                              *
     '****************************************************************************
-    Public MonthlyAttendanceDetailCommand As OleDb.OleDbCommand
-    Public MonthlyAttendanceDetailAdapter As OleDb.OleDbDataAdapter
-    Public MonthlyAttendanceDetailTable As DataTable
     Public MonthlyAttendanceDetailRow As DataRow
 
     '** Tabellenfelder **
@@ -447,20 +296,11 @@ Partial Public Class Database
     '****************************************************************************
     '*  AT-Daten                                                           *
     '****************************************************************************
-    Public DailyAttendanceCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The daily-attendance area has two independent sets, like the areas above.
-    ''' </summary>
-    Public DailyAttendanceAdapter As OleDb.OleDbDataAdapter
-    Public DailyAttendanceTable As DataTable
     Public DailyAttendanceRow As DataRow
 
     '****************************************************************************
     '*  ATF-Felder                                                              *
     '****************************************************************************
-    Public DailyAttendanceDetailCommand As OleDb.OleDbCommand
-    Public DailyAttendanceDetailAdapter As OleDb.OleDbDataAdapter
-    Public DailyAttendanceDetailTable As DataTable
     Public DailyAttendanceDetailRow As DataRow
 
     '** Tabellenfelder **
@@ -500,12 +340,6 @@ Partial Public Class Database
     '****************************************************************************
     '*  MT-Daten                                                           *
     '****************************************************************************
-    Public MonthlyTotalCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The monthly-total area has a single command, adapter, table and row.
-    ''' </summary>
-    Public MonthlyTotalAdapter As OleDb.OleDbDataAdapter
-    Public MonthlyTotalTable As DataTable
     Public MonthlyTotalRow As DataRow
 
     '** Tabellenfelder **
@@ -540,12 +374,6 @@ Partial Public Class Database
     '****************************************************************************
     '*  TP-Daten                                                                *
     '****************************************************************************
-    Public DayPlanCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The day-plan area has a single set. Its tTPTAG and tTPTYP fields are Strings.
-    ''' </summary>
-    Public DayPlanAdapter As OleDb.OleDbDataAdapter
-    Public DayPlanTable As DataTable
     Public DayPlanRow As DataRow
 
     '** Tabellenfelder **
@@ -556,12 +384,6 @@ Partial Public Class Database
     '****************************************************************************
     '*  PM-Daten (Personal-Merker)                              *
     '****************************************************************************
-    Public PersonnelMeasureCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The personnel-measure area has a single set.
-    ''' </summary>
-    Public PersonnelMeasureAdapter As OleDb.OleDbDataAdapter
-    Public PersonnelMeasureTable As DataTable
     Public PersonnelMeasureRow As DataRow
 
     '** Tabellenfelder **
@@ -582,33 +404,16 @@ Partial Public Class Database
     '****************************************************************************
     '*  0-Daten                                                                 *
     '****************************************************************************
-    Public ExecuteCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' This generic set is not tied to one table by its names. Each new assignment to
-    ''' ExecuteCommand, GenericAdapter, GenericTable or GenericRow replaces the previous one, so a
-    ''' caller must read its results before other code reuses the fields.
-    ''' </summary>
-    Public GenericAdapter As OleDb.OleDbDataAdapter
-    Public GenericTable As DataTable
     Public GenericRow As DataRow
 
     '****************************************************************************
     '*  AB-Daten (Abteilung)                                                    *
     '****************************************************************************
-    Public AbsenceCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The absence area has two independent sets, with its typed fields after the detail set.
-    ''' </summary>
-    Public AbsenceAdapter As OleDb.OleDbDataAdapter
-    Public AbsenceTable As DataTable
     Public AbsenceRow As DataRow
 
     '****************************************************************************
     '*  ABF-Daten (Abteilung-Felder)                                            *
     '****************************************************************************
-    Public AbsenceDetailCommand As OleDb.OleDbCommand
-    Public AbsenceDetailAdapter As OleDb.OleDbDataAdapter
-    Public AbsenceDetailTable As DataTable
     Public AbsenceDetailRow As DataRow
 
     '** Tabellenfelder **
@@ -621,49 +426,22 @@ Partial Public Class Database
     '****************************************************************************
     '*  AC-Daten (Auftrag-Code)                                                    *
     '****************************************************************************
-    Public AccountCommand As OleDb.OleDbCommand
-    Public AccountAdapter As OleDb.OleDbDataAdapter
-    Public AccountTable As DataTable
-    Public AccountRow As DataRow
 
     '****************************************************************************
     '*  ACF-Daten (Codes je Auftrag)                                            *
     '****************************************************************************
-    Public AccountDetailCommand As OleDb.OleDbCommand
-    Public AccountDetailAdapter As OleDb.OleDbDataAdapter
-    Public AccountDetailTable As DataTable
     Public AccountDetailRow As DataRow
 
     '** Tabellenfelder **
-    Public tACTYP As Byte       'Typ
-    Public tACNAME As String    'Name
-    Public tACOBJ As Long     'Wert
-    ''' <summary>
-    ''' The seven Boolean flags are independent fields that start as False. Nothing in this class
-    ''' prevents any combination of them, for example both tACLOE and AccountNew being True.
-    ''' </summary>
-    Public tACOFF As Boolean       'Offen
-    Public tACAEN As Boolean       'Geändert
-    Public tACLOE As Boolean       'Gelöscht
-    Public AccountNew As Boolean       'Neu
-    Public tACTEIL As Boolean       'Geändert
-    Public AccountPrinted As Boolean       'Gedruckt
-    Public tACEXP As Boolean       'Exportiert
 
     '****************************************************************************
     '*  AU-Daten (Auftrag)                                                    *
     '****************************************************************************
-    Public OrderCommand As OleDb.OleDbCommand
-    Public OrderAdapter As OleDb.OleDbDataAdapter
-    Public OrderTable As DataTable
     Public OrderRow As DataRow
 
     '****************************************************************************
     '*  AUF-Daten (Auftrag-Felder)                                            *
     '****************************************************************************
-    Public OrderDetailCommand As OleDb.OleDbCommand
-    Public OrderDetailAdapter As OleDb.OleDbDataAdapter
-    Public OrderDetailTable As DataTable
     Public OrderDetailRow As DataRow
 
     '** Tabellenfelder **
@@ -685,94 +463,22 @@ Partial Public Class Database
     '****************************************************************************
     '*  BUK-Daten (Buchungen)
     '****************************************************************************
-    Public BookingCalendarCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The BUK area has two independent sets, like the other two-set areas.
-    ''' </summary>
-    Public BookingCalendarAdapter As OleDb.OleDbDataAdapter
-    Public BookingCalendarTable As DataTable
-    Public BookingCalendarRow As DataRow
 
     '****************************************************************************
     '*  BUKF-Daten (Buchungsköpfe-Felder)
     '****************************************************************************
-    Public BookingCalendarDetailCommand As OleDb.OleDbCommand
-    Public BookingCalendarDetailAdapter As OleDb.OleDbDataAdapter
-    Public BookingCalendarDetailTable As DataTable
     Public BookingCalendarDetailRow As DataRow
 
     '** Tabellenfelder **
-    Public tBUKMANR As String      'Mandant
-    Public tBUKSTORT As String     'Standort
-    ''' <summary>
-    ''' tBUKDATUM is Long, matching tBKDATUM and tEPDATUM, so those dates compare directly without
-    ''' conversion.
-    ''' </summary>
-    Public tBUKDATUM As Long       'Datum
-    Public BookingCalendarPersonNumber As String      'Person
-    Public BookingCalendarSequence As Long       'LfdNr.
-    Public tBUKKST As String       'Kostenstelle
-    Public tBUKABTL As String      'Abteilung
-    Public BookingCalendarSerialNumber As Integer      'Schichtnr.
-    Public BookingCalendarDays As Integer     'Zans.Tag
-    ''' <summary>
-    ''' BookingCalendarDailyHours is a Double, while BookingCalendarDays is an Integer. Rounding
-    ''' applies only when the hours are copied into an Integer.
-    ''' </summary>
-    Public BookingCalendarDailyHours As Double       'Tages.Anz.
-    ''' <summary>
-    ''' Kern, Schicht and Karenz times each appear twice here, as a plan value beside a second
-    ''' Integer field labelled as a deviation. The two fields are independent, so code that sets one
-    ''' does not change the other.
-    ''' </summary>
-    Public tBUKKERNANF As Integer  'Kern Anf.Zt.
-    Public BookingCalendarPeriodStart As Integer    'Anf.Zt.abw.
-    Public tBUKKERNEND As Integer  'Kern End-Zt.
-    Public BookingCalendarPeriodEnd As Integer    'End-Zt.abw.
-    Public tBUKSANF As Integer     'Schicht von
-    Public BookingCalendarTimeStart As Integer     'Anf.abw.
-    Public tBUKSEND As Integer     'Schicht bis
-    Public tBUKZEND As Integer     'Ende.abw.
-    Public tBUKKARANF As Integer     'Schicht von
-    Public BookingCalendarCardTimeStart As Integer    'Anf.abw.
-    Public tBUKKAREND As Integer     'Schicht bis
-    Public tBUKZKAREND As Integer     'Ende.abw.
-    ''' <summary>
-    ''' Each of the three periods here has its own type, start, end and total, the same shape as the
-    ''' TimeModelSchedule period fields. Values can therefore be copied one to one, period by
-    ''' period.
-    ''' </summary>
-    Public BookingCalendarPeriod1Type As Integer    'P1.Typ
-    Public BookingCalendarPeriod1Start As Integer    'P1.Anfang
-    Public tBUKP1END As Integer    'P1.Ende
-    Public BookingCalendarPeriod1Total As Integer    'P1.Gesamt
-    Public BookingCalendarPeriod2Type As Integer    'P2.Typ
-    Public BookingCalendarPeriod2Start As Integer    'P2.Anfang
-    Public tBUKP2END As Integer    'P2.Ende
-    Public BookingCalendarPeriod2Total As Integer    'P2.Gesamt
-    Public BookingCalendarPeriod3Type As Integer    'P3.Typ
-    Public BookingCalendarPeriod3Start As Integer    'P3.Anfang
-    Public tBUKP3END As Integer    'P3.Ende
-    Public BookingCalendarPeriod3Total As Integer    'P3.Gesamt
 
     '****************************************************************************
     '*  BUP-Daten (Buchungen-Positionen)
     '****************************************************************************
-    Public BookingItemCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The BUP area pairs its table with BookingPunchRow, and the BUPF set pairs its table with
-    ''' BookingPunchDetailRow. The row names differ from their table names.
-    ''' </summary>
-    Public BookingItemAdapter As OleDb.OleDbDataAdapter
-    Public BookingItemTable As DataTable
     Public BookingPunchRow As DataRow
 
     '****************************************************************************
     '*  BUPF-Daten (Buchungsköpfe-Felder)
     '****************************************************************************
-    Public BookingItemSqlCommand As OleDb.OleDbCommand
-    Public BookingItemSqlAdapter As OleDb.OleDbDataAdapter
-    Public BookingItemSqlTable As DataTable
     Public BookingPunchDetailRow As DataRow
 
     '** Tabellenfelder **
@@ -789,9 +495,6 @@ Partial Public Class Database
     '****************************************************************************
     '*  BS-Daten (Bewegungsschlüssel)
     '****************************************************************************
-    Public BookingCodeCommand As OleDb.OleDbCommand
-    Public BookingCodeAdapter As OleDb.OleDbDataAdapter
-    Public BookingCodeTable As DataTable
     Public BookingCodeRow As DataRow
 
     '** Tabellenfelder **
@@ -819,10 +522,6 @@ Partial Public Class Database
     '****************************************************************************
     '*  EP-Daten (Einsatzplanung)
     '****************************************************************************
-    Public ShiftPlanCommand As OleDb.OleDbCommand
-    Public ShiftPlanAdapter As OleDb.OleDbDataAdapter
-    Public ShiftPlanTable As DataTable
-    Public ShiftPlanRow As DataRow
     ''' <summary>
     ''' ShiftPlanDataSet sits beside ShiftPlanTable. A DataTable can belong to only one DataSet at a
     ''' time, so adding ShiftPlanTable here while it is already in another DataSet throws
@@ -833,140 +532,60 @@ Partial Public Class Database
     '****************************************************************************
     '*  EPF-Daten (Einsatzplanung-Felder)
     '****************************************************************************
-    Public ShiftPlanDetailCommand As OleDb.OleDbCommand
-    Public ShiftPlanDetailAdapter As OleDb.OleDbDataAdapter
-    Public ShiftPlanDetailTable As DataTable
     Public ShiftPlanDetailRow As DataRow
 
-    ''' <summary>
-    ''' This third set gives the shift-plan area a separate adapter and table, independent of both
-    ''' sets above, so filling it leaves them unchanged.
-    ''' </summary>
-    Public ShiftPlanExtraDetailCommand As OleDb.OleDbCommand
-    Public ShiftPlanExtraDetailAdapter As OleDb.OleDbDataAdapter
-    Public ShiftPlanExtraDetailTable As DataTable
     Public ShiftPlanExtraDetailRow As DataRow
 
     '** Tabellenfelder **
-    Public tEPMANR As String      'Mandant
-    Public tEPSTORT As String     'Standort
-    Public ShiftPlanPersonNumber As String       'Person
-    ''' <summary>
-    ''' tEPDATUM is Long, tEPVON and tEPBIS are Integer, and tEPDATANZ is a Date that starts as
-    ''' Date.MinValue until it is assigned.
-    ''' </summary>
-    Public tEPDATUM As Long     'Datum
-    Public tEPVON As Integer     'Zeit von
-    Public tEPBIS As Integer     'Zeit bis
-    Public tEPDATANZ As Date     'angezeigt am
-    Public tEPBEMERK As String     'Bemerkung
 
     '****************************************************************************
     '*  FT-Daten (Feiertage)
     '****************************************************************************
-    Public HolidayCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The holiday area has two independent sets, with its typed fields after the detail set.
-    ''' </summary>
-    Public HolidayAdapter As OleDb.OleDbDataAdapter
-    Public HolidayTable As DataTable
-    Public HolidayRow As DataRow
 
     '****************************************************************************
     '*  FTF-Daten (Feiertage-Felder)
     '****************************************************************************
-    Public HolidayDetailCommand As OleDb.OleDbCommand
-    Public HolidayDetailAdapter As OleDb.OleDbDataAdapter
-    Public HolidayDetailTable As DataTable
     Public HolidayDetailRow As DataRow
 
     '** Tabellenfelder **
-    Public HolidaySequence As Long        'LfdNr.
     Public tFTMANR As String        'Mandant
     Public tFTSTORT As String        'Standort
-    ''' <summary>
-    ''' The holiday record carries both a Date field and a Long date field, tFTDATLNG. The two are
-    ''' independent variables, so code that changes one has to set the other itself.
-    ''' </summary>
-    Public tFTDATUM As Date          'Datum
-    Public HolidayDescription As String          'Bezeichnung
-    Public tFTANF As Integer         'Anfang
-    Public tFTDATLNG As Long         'Datum-Long
 
     '****************************************************************************
     '*  KW-Daten (Kostenwerte)
     '****************************************************************************
-    Public CalendarWeekCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The KW area has two independent sets.
-    ''' </summary>
-    Public CalendarWeekAdapter As OleDb.OleDbDataAdapter
-    Public CalendarWeekTable As DataTable
-    Public CalendarWeekRow As DataRow
 
     '****************************************************************************
     '*  KWF-Daten (Kostenwerte-Felder)                               *
     '****************************************************************************
-    Public CalendarWeekDetailCommand As OleDb.OleDbCommand
-    Public CalendarWeekDetailAdapter As OleDb.OleDbDataAdapter
-    Public CalendarWeekDetailTable As DataTable
     Public CalendarWeekDetailRow As DataRow
 
     '** Tabellenfelder **
-    Public CalendarWeekSequence As Integer        'LfdNr.
-    Public tKWNAME As String          'Name
-    Public CalendarWeekCode As String          'Kennung
-    Public CalendarWeekEmployeeNumber As String          'Mandant
-    Public tKWSTORT As String         'Standort
 
     '****************************************************************************
     '*  KS-Daten (Kostenstellen)
     '****************************************************************************
-    Public CostCenterCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The cost-centre area has two independent sets.
-    ''' </summary>
-    Public CostCenterAdapter As OleDb.OleDbDataAdapter
-    Public CostCenterTable As DataTable
-    Public CostCenterRow As DataRow
 
     '****************************************************************************
     '*  KSF-Daten (Kostenstellen-Felder)
     '****************************************************************************
-    Public CostCenterDetailCommand As OleDb.OleDbCommand
-    Public CostCenterDetailAdapter As OleDb.OleDbDataAdapter
-    Public CostCenterDetailTable As DataTable
     Public CostCenterDetailRow As DataRow
 
     '** Tabellenfelder **
     Public CostCenterSequence As Long       'LfdNr.
     Public tKSMANR As String      'Mandant
     Public tKSSTORT As String     'Standort
-    ''' <summary>
-    ''' CostCenterNumber is a String, the same type as BookingCostCenter, WorkPlanCostCenter,
-    ''' PersonCostCenter and MonthlyTotalCostCenter, so these compare directly.
-    ''' </summary>
-    Public CostCenterNumber As String        'Kostenstelle
-    Public CostCenterDescription As String       'Bezeichnung
 
     '****************************************************************************
     '*  LZ-Daten (Lizenz)
     '****************************************************************************
-    Public LicenseCommand As OleDb.OleDbCommand
-    Public LicenseAdapter As OleDb.OleDbDataAdapter
-    Public LicenseTable As DataTable
-    Public LicenseRow As DataRow
 
 
     '** Tabellenfelder **
-    Public LicenseKey As String
 
     '****************************************************************************
     '*  MA-Daten (Mandanten)
     '****************************************************************************
-    Public EmployeeCommand As OleDb.OleDbCommand
-    Public EmployeeAdapter As OleDb.OleDbDataAdapter
-    Public EmployeeTable As DataTable
     Public EmployeeRow As DataRow
     ''' <summary>
     ''' EmployeeDataSet follows the same rule as ShiftPlanDataSet: EmployeeTable can join it only if
@@ -981,9 +600,6 @@ Partial Public Class Database
     '****************************************************************************
     '*  MO-Daten (Monats-Statistik
     '****************************************************************************
-    Public MonthlySummaryCommand As OleDb.OleDbCommand
-    Public MonthlySummaryAdapter As OleDb.OleDbDataAdapter
-    Public MonthlySummaryTable As DataTable
     Public MonthlySummaryRow As DataRow
 
     '** Tabellenfelder **
@@ -1010,20 +626,11 @@ Partial Public Class Database
     '****************************************************************************
     '*  PF-Daten (Parameter-Felder)                              *
     '****************************************************************************
-    Public ProfileCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The profile area has two independent sets.
-    ''' </summary>
-    Public ProfileAdapter As OleDb.OleDbDataAdapter
-    Public ProfileTable As DataTable
     Public ProfileRow As DataRow
 
     '****************************************************************************
     '*  PFF-Daten
     '****************************************************************************
-    Public ProfileDetailCommand As OleDb.OleDbCommand
-    Public ProfileDetailAdapter As OleDb.OleDbDataAdapter
-    Public ProfileDetailTable As DataTable
     Public ProfileDetailRow As DataRow
 
     '** Tabellenfelder **
@@ -1071,29 +678,16 @@ Partial Public Class Database
     '****************************************************************************
     '*  PN-Daten (Personal)
     '****************************************************************************
-    Public PersonCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The personnel area has three independent sets, PN, PNF and PNO, each with its own command,
-    ''' adapter, table and row. Refilling one table leaves the other two as they were.
-    ''' </summary>
-    Public PersonAdapter As OleDb.OleDbDataAdapter
-    Public PersonTable As DataTable
     Public PersonRow As DataRow
 
     '****************************************************************************
     '*  PNF-Personal-Stammdaten
     '****************************************************************************
-    Public PersonDetailCommand As OleDb.OleDbCommand
-    Public PersonDetailAdapter As OleDb.OleDbDataAdapter
-    Public PersonDetailTable As DataTable
     Public PersonDetailRow As DataRow
 
     '****************************************************************************
     '*  PNO-Personal-Kostenstellen
     '****************************************************************************
-    Public PersonNoteCommand As OleDb.OleDbCommand
-    Public PersonNoteAdapter As OleDb.OleDbDataAdapter
-    Public PersonNoteTable As DataTable
     Public PersonNoteRow As DataRow
 
     '** Tabellenfelder **
@@ -1101,7 +695,6 @@ Partial Public Class Database
     Public tPNID As Long        'ID
     Public tPNMANR As String      'Mandant
     Public tPNSTORT As String    'Standort
-    Public PersonNumber As String    'Personal-Nr.
     Public PersonActive As Boolean   'Aktiv
     Public tPNANREDE As String    'Anrede
     Public tPNTITEL As String    'Titel
@@ -1159,20 +752,11 @@ Partial Public Class Database
     '****************************************************************************
     '*  PK-Daten (Personal-Kontakt)
     '****************************************************************************
-    Public PersonnelCardCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The PK area has two independent sets.
-    ''' </summary>
-    Public PersonnelCardAdapter As OleDb.OleDbDataAdapter
-    Public PersonnelCardTable As DataTable
     Public PersonnelCardRow As DataRow
 
     '****************************************************************************
     '*  PKF-Kontakt-Felder
     '****************************************************************************
-    Public PersonnelCardDetailCommand As OleDb.OleDbCommand
-    Public PersonnelCardDetailAdapter As OleDb.OleDbDataAdapter
-    Public PersonnelCardDetailTable As DataTable
     Public PersonnelCardDetailRow As DataRow
 
     '** Tabellenfelder **
@@ -1187,79 +771,33 @@ Partial Public Class Database
     '****************************************************************************
     '*  PR-Daten (Pausentypen)
     '****************************************************************************
-    Public ProjectCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The PR area declares only its command, adapter, table and row, with no typed field variables
-    ''' of its own.
-    ''' </summary>
-    Public ProjectAdapter As OleDb.OleDbDataAdapter
-    Public ProjectTable As DataTable
     Public ProjectRow As DataRow
 
     '****************************************************************************
     '*  SO-Daten (Sonderart)                                   *
     '****************************************************************************
-    Public SpecialOrderCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The SO area has a single set. All three of its typed fields are Strings, including the tSONR
-    ''' sequence.
-    ''' </summary>
-    Public SpecialOrderAdapter As OleDb.OleDbDataAdapter
-    Public SpecialOrderTable As DataTable
-    Public SpecialOrderRow As DataRow
 
     '** Tabellenfelder **
-    Public tSONR As String        'LfdNr.
-    Public tSOBEZ As String       'Bezeichnung
-    Public tSOBULA As String       'Buchungslauf
 
     '****************************************************************************
     '*  SU-Daten (Sonderzuschläge)
     '****************************************************************************
-    Public SuspensionCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The SU area has two independent sets.
-    ''' </summary>
-    Public SuspensionAdapter As OleDb.OleDbDataAdapter
-    Public SuspensionTable As DataTable
-    Public SuspensionRow As DataRow
 
     '****************************************************************************
     '*  SUF-Daten (Sonderzuschlag-Felder)
     '****************************************************************************
-    Public SuspensionDetailCommand As OleDb.OleDbCommand
-    Public SuspensionDetailAdapter As OleDb.OleDbDataAdapter
-    Public SuspensionDetailTable As DataTable
     Public SuspensionDetailRow As DataRow
 
     '** Tabellenfelder **
-    Public tSUMANR As String       'Mandant
-    Public tSUSTORT As String       'Standort
-    Public tSUNR As String       'Sonderzuschlag
-    Public tSUBEZ As String       'Bezeichnung
-    Public tSUTRANSDAT As Date
-    ''' <summary>
-    ''' tSUDEAKTIV defaults to False, so an unloaded record reads as not deactivated.
-    ''' </summary>
-    Public tSUDEAKTIV As Boolean      'Deaktiviert
 
     '****************************************************************************
     '*  UA-Daten (Urlaubsanträge)
     '****************************************************************************
-    Public LeaveEntitlementCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The UA area has two independent sets.
-    ''' </summary>
-    Public LeaveEntitlementAdapter As OleDb.OleDbDataAdapter
-    Public LeaveEntitlementTable As DataTable
     Public LeaveEntitlementRow As DataRow
 
     '****************************************************************************
     '*  UAF-Daten (Urlaubsanträge-Felder)
     '****************************************************************************
-    Public LeaveEntitlementDetailCommand As OleDb.OleDbCommand
-    Public LeaveEntitlementDetailAdapter As OleDb.OleDbDataAdapter
-    Public LeaveEntitlementDetailTable As DataTable
     Public LeaveEntitlementDetailRow As DataRow
 
     '** Tabellenfelder **
@@ -1290,20 +828,11 @@ Partial Public Class Database
     '****************************************************************************
     '*  ZM-Daten (Zeitmodelle)
     '****************************************************************************
-    Public TimeModelCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The ZM area has two independent sets.
-    ''' </summary>
-    Public TimeModelAdapter As OleDb.OleDbDataAdapter
-    Public TimeModelTable As DataTable
     Public TimeModelRow As DataRow
 
     '****************************************************************************
     '*  ZMF-Daten (Zeitmodelle-Felder)
     '****************************************************************************
-    Public TimeModelDetailCommand As OleDb.OleDbCommand
-    Public TimeModelDetailAdapter As OleDb.OleDbDataAdapter
-    Public TimeModelDetailTable As DataTable
     Public TimeModelDetailRow As DataRow
 
     '** Tabellenfelder **
@@ -1323,20 +852,11 @@ Partial Public Class Database
     '****************************************************************************
     '*  ZT-Daten (Zeitmodelle-Tage)                             *
     '****************************************************************************
-    Public TimeModelScheduleCommand As OleDb.OleDbCommand
-    ''' <summary>
-    ''' The ZT area has two independent sets.
-    ''' </summary>
-    Public TimeModelScheduleAdapter As OleDb.OleDbDataAdapter
-    Public TimeModelScheduleTable As DataTable
     Public TimeModelScheduleRow As DataRow
 
     '****************************************************************************
     '*  ZTF-Daten (Zeitmodelle-Tage-Felder)                              *
     '****************************************************************************
-    Public TimeModelScheduleDetailCommand As OleDb.OleDbCommand
-    Public TimeModelScheduleDetailAdapter As OleDb.OleDbDataAdapter
-    Public TimeModelScheduleDetailTable As DataTable
     Public TimeModelScheduleDetailRow As DataRow
 
     '** Tabellenfelder **
@@ -1380,4 +900,3 @@ Partial Public Class Database
     Public Shared SharedCommandBuilder As New OleDb.OleDbCommandBuilder
 
 End Class
-End Namespace
