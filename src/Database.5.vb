@@ -23,20 +23,19 @@ Partial Public Class Database
                 tUAMANR = LeaveEntitlementRow("UAMANR").ToString
                 tUASTORT = LeaveEntitlementRow("UASTORT").ToString
                 LeaveEntitlementPersonNumber = LeaveEntitlementRow("UAPNNR").ToString
-                ' CLng and CByte throw InvalidCastException on a NULL cell. CByte also throws
-                ' OverflowException for a value outside 0 to 255. Either way, the fields assigned
-                ' before the failing column stay set while the method returns False.
-                tUAVONDAT = CLng(LeaveEntitlementRow("UAVONDAT"))
+                ' Datumsfelder als yyyyMMdd, leere als 0. CByte throws on a NULL cell or a value
+                ' outside 0 to 255; the fields assigned before it stay set while the method returns False.
+                tUAVONDAT = If(IsDBNull(LeaveEntitlementRow("UAVONDAT")), 0, CLng(Format(LeaveEntitlementRow("UAVONDAT"), "yyyyMMdd")))
                 tUAVONTYP = CByte(LeaveEntitlementRow("UAVONTYP"))
-                tUABISDAT = CLng(LeaveEntitlementRow("UABISDAT"))
+                tUABISDAT = If(IsDBNull(LeaveEntitlementRow("UABISDAT")), 0, CLng(Format(LeaveEntitlementRow("UABISDAT"), "yyyyMMdd")))
                 tUABISTYP = CByte(LeaveEntitlementRow("UABISTYP"))
                 tUAURLTYP = CByte(LeaveEntitlementRow("UAURLTYP"))
                 tUASTATUS = CByte(LeaveEntitlementRow("UASTATUS"))
-                LeaveEntitlementCreatedDate = CLng(LeaveEntitlementRow("UAERFDAT"))
-                tUABEARBDAT = CLng(LeaveEntitlementRow("BEARBDAT"))
-                tUAGENDAT = CLng(LeaveEntitlementRow("UAGENDAT"))
-                tUAABGELDAT = CLng(LeaveEntitlementRow("UAABGELDAT"))
-                tUALOESCH = CLng(LeaveEntitlementRow("UALOESCH"))
+                LeaveEntitlementCreatedDate = If(IsDBNull(LeaveEntitlementRow("UAERFDAT")), 0, CLng(Format(LeaveEntitlementRow("UAERFDAT"), "yyyyMMdd")))
+                tUABEARBDAT = If(IsDBNull(LeaveEntitlementRow("UABEARBDAT")), 0, CLng(Format(LeaveEntitlementRow("UABEARBDAT"), "yyyyMMdd")))
+                tUAGENDAT = If(IsDBNull(LeaveEntitlementRow("UAGENDAT")), 0, CLng(Format(LeaveEntitlementRow("UAGENDAT"), "yyyyMMdd")))
+                tUAABGELDAT = If(IsDBNull(LeaveEntitlementRow("UAABGELDAT")), 0, CLng(Format(LeaveEntitlementRow("UAABGELDAT"), "yyyyMMdd")))
+                tUALOESCH = If(IsDBNull(LeaveEntitlementRow("UALOESCH")), 0, CLng(Format(LeaveEntitlementRow("UALOESCH"), "yyyyMMdd")))
                 tUABEMERK = LeaveEntitlementRow("UABEMERK").ToString
             Else
                 ' Callers can test the sequence for 0 afterwards to tell a missing row from a

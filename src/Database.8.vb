@@ -280,11 +280,11 @@ Partial Public Class Database
                 Else : TimeModelCardMinimum = TimeModelRow.Item("ZMKARMIN")
                 End If
             Else
-                ' When no row matches, TimeModelNumber is blanked and the flags get the same
-                ' defaults as for null columns. TimeModelSequence and TimeModelShortName keep
-                ' their earlier values. The function still returns True, so callers detect the
-                ' miss by a blank TimeModelNumber or a Nothing TimeModelRow.
+                ' When no row matches, TimeModelNumber is blanked, TimeModelSequence set to 0 and
+                ' the flags get the same defaults as for null columns. TimeModelShortName keeps
+                ' its earlier value. The function still returns True.
                 TimeModelNumber = ""
+                TimeModelSequence = 0
                 ' This placeholder has no trailing exclamation mark, unlike the one used for a
                 ' null ZMBEZ, so the two cases can be told apart.
                 TimeModelDescription = "F E H L T"

@@ -141,7 +141,7 @@ Partial Public Class Database
     ''' Holds the result of whatever strPcSQL names. It is filled without a key, so only positional
     ''' or filtered access works on it.
     ''' </summary>
-    Private OrderDetailTable As New DataTable
+    Public OrderDetailTable As New DataTable
     Private BookingCalendarCommand As New OleDbCommand
     Private BookingCalendarAdapter As New OleDbDataAdapter
     Public BookingCalendarTable As New DataTable
@@ -617,7 +617,7 @@ Partial Public Class Database
     End Function
 
     ''' <summary>
-    ''' Loads into OrderDetailTable whatever strPcSQL names, through FileConnection. The caller must
+    ''' Loads into OrderDetailTable what the query in strPcSQL selects, through FileConnection. The caller must
     ''' set strPcSQL before calling. The result has no primary key because AddWithKey is not set
     ''' here.
     ''' </summary>
@@ -629,7 +629,7 @@ Partial Public Class Database
             With OrderDetailCommand
                 .Connection = FileConnection
                 .CommandText = strPcSQL
-                .CommandType = CommandType.TableDirect
+                .CommandType = CommandType.Text
             End With
             With OrderDetailAdapter
                 .SelectCommand = OrderDetailCommand

@@ -980,6 +980,10 @@ Public Class frmMAIN
                         strBUG = "AUS-108"
                         subPROTOKOLL("buche Daten")
                         Call subBUCHEN()
+                        '// subBUCHEN setzt Profil und Mandant der gebuchten Dateien; die des Profils wieder herstellen
+                        cDB.ProfileRow = row
+                        strPcMANR = cDB.ProfileRow("PFMANR")
+                        strPcSTORT = cDB.ProfileRow("PFSTORT")
                         If System.IO.File.Exists(strAKTIV) = False Then
                             subPROTOKOLL("EXCAKTIV fehlt, Programm beenden")
                             bolENDE = True
@@ -1143,8 +1147,8 @@ Public Class frmMAIN
                                 strBUG = "AUS-130"
                                 strFILADR = ""
                                 intZAHL = 0
-                                For Each rowAUF As DataRow In .PersonDetailTable.Rows
-                                    .PersonDetailRow = rowAUF
+                                For Each rowAUF As DataRow In .OrderDetailTable.Rows
+                                    .OrderDetailRow = rowAUF
                                     strBUG = "AUS-131"
                                     If (strFILADR <> .OrderDetailRow("SUNR").ToString) Then
                                         strBUG = "AUS-132"

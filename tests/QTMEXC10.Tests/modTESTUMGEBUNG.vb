@@ -101,3 +101,20 @@ Public Module modTESTUMGEBUNG
     End Function
 
 End Module
+
+Public Module modUHRDATEIEN
+
+    ' Schreibt eine Uhrdatei mit verschlüsselten Zeilen (funENCRYP) in den Ordner
+    Public Function funUHRDATEI(strORDNER As String, strNAME As String, ParamArray strZEILEN() As String) As String
+        Dim strDATEI As String = Path.Combine(strORDNER, strNAME)
+        File.WriteAllLines(strDATEI, strZEILEN.Select(Function(z) funENCRYP(z)))
+        Return strDATEI
+    End Function
+
+    Public ReadOnly Property strIMPORT As String
+        Get
+            Return Path.Combine(strPROG, "IMPORT")
+        End Get
+    End Property
+
+End Module
