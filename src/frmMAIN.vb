@@ -1057,7 +1057,7 @@ Public Class frmMAIN
                                                 If CBool(cDB.ProfileRow("PFSFTP")) = True Then
                                                     Call subEXPSFTP(cDB.ProfileRow("PFFTPADR"), cDB.ProfileRow("PFFTPUSR"), cDB.ProfileRow("PFFTPPWD"), cDB.ProfileRow("PFFTPFPT").ToString, cDB.ProfileRow("PFFTPSTO").ToString)
                                                 Else
-                                                    Call subEXPFTP(cDB.ProfileRow("PFFTPADR"), cDB.ProfileRow("PFFTPUSR"), cDB.ProfileRow("PFFTPPWD"), cDB.ProfileRow("PFFTPSTO").ToString, strFILNADTMP)
+                                                    Call subEXPFTP(cDB.ProfileRow("PFFTPADR"), cDB.ProfileRow("PFFTPUSR"), cDB.ProfileRow("PFFTPPWD"), cDB.ProfileRow("PFFTPSTO").ToString, strFILADL)
                                                 End If
 
                                         End Select
@@ -1126,7 +1126,7 @@ Public Class frmMAIN
                                         If CBool(cDB.ProfileRow("PFSFTP")) = True Then
                                             Call subEXPSFTP(cDB.ProfileRow("PFFTPADR"), cDB.ProfileRow("PFFTPUSR"), cDB.ProfileRow("PFFTPPWD"), cDB.ProfileRow("PFFTPFPT").ToString, cDB.ProfileRow("PFFTPSTO").ToString)
                                         Else
-                                            Call subEXPFTP(cDB.ProfileRow("PFFTPADR"), cDB.ProfileRow("PFFTPUSR"), cDB.ProfileRow("PFFTPPWD"), cDB.ProfileRow("PFFTPSTO").ToString, strFILAUFTMP)
+                                            Call subEXPFTP(cDB.ProfileRow("PFFTPADR"), cDB.ProfileRow("PFFTPUSR"), cDB.ProfileRow("PFFTPPWD"), cDB.ProfileRow("PFFTPSTO").ToString, strFILADL)
                                         End If
 
                                 End Select
@@ -1247,7 +1247,7 @@ Public Class frmMAIN
                                                 If CBool(cDB.ProfileRow("PFSFTP")) = True Then
                                                     Call subEXPSFTP(cDB.ProfileRow("PFFTPADR"), cDB.ProfileRow("PFFTPUSR"), cDB.ProfileRow("PFFTPPWD"), cDB.ProfileRow("PFFTPFPT").ToString, cDB.ProfileRow("PFFTPSTO").ToString)
                                                 Else
-                                                    Call subEXPFTP(cDB.ProfileRow("PFFTPADR"), cDB.ProfileRow("PFFTPUSR"), cDB.ProfileRow("PFFTPPWD"), cDB.ProfileRow("PFFTPSTO").ToString, strFILAUFTMP)
+                                                    Call subEXPFTP(cDB.ProfileRow("PFFTPADR"), cDB.ProfileRow("PFFTPUSR"), cDB.ProfileRow("PFFTPPWD"), cDB.ProfileRow("PFFTPSTO").ToString, strFILNADTMP)
                                                 End If
 
                                         End Select
@@ -1333,7 +1333,7 @@ Public Class frmMAIN
                                         If CBool(cDB.ProfileRow("PFSFTP")) = True Then
                                             Call subEXPSFTP(cDB.ProfileRow("PFFTPADR"), cDB.ProfileRow("PFFTPUSR"), cDB.ProfileRow("PFFTPPWD"), cDB.ProfileRow("PFFTPFPT").ToString, cDB.ProfileRow("PFFTPSTO").ToString)
                                         Else
-                                            Call subEXPFTP(cDB.ProfileRow("PFFTPADR"), cDB.ProfileRow("PFFTPUSR"), cDB.ProfileRow("PFFTPPWD"), cDB.ProfileRow("PFFTPSTO").ToString, strFILAUFTMP)
+                                            Call subEXPFTP(cDB.ProfileRow("PFFTPADR"), cDB.ProfileRow("PFFTPUSR"), cDB.ProfileRow("PFFTPPWD"), cDB.ProfileRow("PFFTPSTO").ToString, strFILNADTMP)
                                         End If
 
                                 End Select

@@ -1,2 +1,0 @@
-' Die Tests teilen den Zustand des Programms (Module, Programmordner): nacheinander ausführen
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>

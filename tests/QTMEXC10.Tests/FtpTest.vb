@@ -1,0 +1,47 @@
+' FTP-Server auf 127.0.0.1:2121 (python3-pyftpdlib, von .ci/run gestartet), Benutzer qtm, Wurzel /tmp/QTMEXC10_FTP
+<Collection("Programm")>
+Public Class FtpTest
+
+    Private ReadOnly strFTP As String = "/tmp/QTMEXC10_FTP"
+
+    Private Sub subFTPPROFIL(intTRANSTYP As Integer)
+        subAUFBAU()
+        subSTAMMDATEN(intTRANSTYP:=intTRANSTYP)
+        funSQL(strFIL, "UPDATE tblParameter SET PFFTPADR = '127.0.0.1:2121', PFFTPUSR = 'qtm', PFFTPPWD = 'geheim', PFFTPSTO = '', PFSFTP = 0")
+        subPERSON("P1", "Mueller", "Anna")
+        For Each strORDNER As String In {"QTOUT", "QTIN"}
+            If Directory.Exists(Path.Combine(strFTP, strORDNER)) Then Directory.Delete(Path.Combine(strFTP, strORDNER), True)
+            Directory.CreateDirectory(Path.Combine(strFTP, strORDNER))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub FtpImport_holtBucUndUanAusQTOUTUndLoeschtSie()
+        subFTPPROFIL(1)
+        funUHRDATEI(Path.Combine(strFTP, "QTOUT"), "U1_261214_0815.BUC", "P1|1100|0815|a|")
+        funUHRDATEI(Path.Combine(strFTP, "QTOUT"), "U1_261214_1.UAN", "|P1|8010|01.02.2027|05.02.2027|1|1|Urlaub|1|")
+        File.WriteAllText(Path.Combine(strFTP, "QTOUT", "ANDERE.TXT"), "bleibt")
+        Dim frm As frmMAIN = funSTART()
+        Try
+            Assert.Equal({"ANDERE.TXT"}, Directory.GetFiles(Path.Combine(strFTP, "QTOUT")).Select(Function(f) Path.GetFileName(f)).ToArray)
+            Assert.Equal(1, funSQL(strFIL, "SELECT * FROM tblBuchungenPositionen").Rows.Count)
+            Assert.Equal(1, funSQL(strFIL, "SELECT * FROM tblUrlaubsantrag").Rows.Count)
+        Finally
+            subENDE(frm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FtpExport_PersonaldatenEinerTyp2UhrKommenAlsAdrInQTIN()
+        subFTPPROFIL(2)
+        Dim frm As frmMAIN = funSTART()
+        Try
+            Dim strADR As String = Path.Combine(strFTP, "QTIN", "U1_" & Format(Today, "yyMMdd") & ".ADR")
+            Assert.Equal({"P1|Mueller|Anna|12,5|3,25|0|"}, File.ReadAllLines(strADR).Select(Function(z) funDECRYP(z)).ToArray)
+            Assert.Empty(Directory.GetFiles(Path.Combine(strPROG, "EXPORT"), "*ADR"))
+        Finally
+            subENDE(frm)
+        End Try
+    End Sub
+
+End Class
