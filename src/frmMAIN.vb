@@ -798,6 +798,7 @@ Public Class frmMAIN
         If System.IO.File.Exists(strAKTIV) = False Then
             subPROTOKOLL("Datei <aktiv> fehlt; Programm beenden")
             bolENDE = True
+            Timer1.Enabled = True
         Else
 
             If intPRGCOUNT > 60 Then
@@ -920,6 +921,7 @@ Public Class frmMAIN
                 '//------------------------------------------------------------------
                 If System.IO.File.Exists(strAKTIV) = False Then
                     bolENDE = True
+                    Timer1.Enabled = True
                     subPROTOKOLL("EXCAKTIV fehlt, Programm beenden")
                     Exit Sub
                 End If
@@ -987,6 +989,7 @@ Public Class frmMAIN
                         If System.IO.File.Exists(strAKTIV) = False Then
                             subPROTOKOLL("EXCAKTIV fehlt, Programm beenden")
                             bolENDE = True
+                            Timer1.Enabled = True
                             Exit Sub
                         End If
 
@@ -1924,6 +1927,7 @@ Public Class frmMAIN
     End Sub
 
     Private Sub NotifyIcon1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles NotifyIcon1.DoubleClick
+        Me.Show()
         Me.WindowState = FormWindowState.Normal
         Me.ShowInTaskbar = True
     End Sub

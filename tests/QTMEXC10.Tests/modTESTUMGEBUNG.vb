@@ -87,10 +87,21 @@ Public Module modTESTUMGEBUNG
     End Function
 
     Public Sub subENDE(frm As frmMAIN)
+        If frm.IsDisposed Then Exit Sub
         frm.tmrEXCHANGE.Enabled = False
         frm.Timer1.Enabled = False
         frm.Dispose()
     End Sub
+
+    ' Lässt die Timer des Programms laufen, bis die Bedingung gilt oder die Zeit um ist
+    Public Function funWARTEN(funBEDINGUNG As Func(Of Boolean), intSEKUNDEN As Integer) As Boolean
+        Dim datENDE As Date = Now.AddSeconds(intSEKUNDEN)
+        Do Until funBEDINGUNG() OrElse Now > datENDE
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Return funBEDINGUNG()
+    End Function
 
     Public Function funFELD(obj As Object, strNAME As String) As Object
         Return obj.GetType.GetField(strNAME, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(obj)
