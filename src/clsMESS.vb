@@ -5,10 +5,10 @@ Imports System.Data.OleDb
 ''' Holds the state of one message dialog and wraps four side tasks, each of which returns True on
 ''' success. showMesForm calls cDB.tMES_OPEN and then looks up the message by object, number and
 ''' type; it shows frmMESSAGE modally only when cDB.tMESFIND finds one. sendERRMAIL sends the given
-''' text as a notice mail to support using the SMTP server, credentials and SSL flag from cDB.
-''' funPROTOKOLL sets strPcSQLPROT before calling t42_OPEN, then fills row 0 of the project table
-''' with date, time, object, user, text, error and result, and saves it. funPROTEXP replaces umlauts
-''' and ß with ASCII pairs and appends the line to PROTOKOLL.TXT.
+''' text as a notice mail to support using the SMTP server, credentials and SSL flag that
+''' cDB.tPA_OPEN reads. funPROTOKOLL sets strPcSQLPROT to the protocol table before calling t42_OPEN,
+''' then adds a row with date, time, object, user, text, error and result, and saves it. funPROTEXP
+''' replaces umlauts and ß with ASCII pairs and appends the line to PROTOKOLL.TXT beside the database.
 ''' </summary>
 Public Class clsMESS
     'Attribute for connection
@@ -42,6 +42,7 @@ Public Class clsMESS
 
         Application.DoEvents()
         Try
+            cDB.tPA_OPEN()
             Dim msg As New System.Net.Mail.SmtpClient(cDB.ParameterSmtpServer)
             msg.Credentials = New System.Net.NetworkCredential(cDB.ParameterSmtpUser, cDB.ParameterSmtpPassword)
             If cDB.ParameterSmtpSsl = True Then
@@ -62,9 +63,9 @@ Public Class clsMESS
     Public Function funPROTOKOLL(strFPTEXT As String) As Boolean
         Try
             funPROTOKOLL = False
-            strPcSQLPROT = "SELECT * FROM tblPROTOKOLL ORDER BY PRDAT, PRZEIT"
+            strPcSQLPROT = "tblPROTOKOLL"
             If cDB.t42_OPEN() Then
-                cDB.ProjectRow = cDB.ProjectTable.Rows(0)
+                cDB.ProjectRow = cDB.ProjectTable.NewRow()
                 cDB.ProjectRow("PRDAT") = Format(Now, "yyyyMMdd")
                 cDB.ProjectRow("PRZEIT") = Format(Now, "HHmmss")
                 cDB.ProjectRow("PROBJ") = CStr(lngPcOBJNR)
@@ -72,6 +73,7 @@ Public Class clsMESS
                 cDB.ProjectRow("PRTEXT") = strFPTEXT
                 cDB.ProjectRow("PRERR") = Left(strBUG, 20)
                 cDB.ProjectRow("PRRSLT") = CStr(intRESP)
+                cDB.ProjectTable.Rows.Add(cDB.ProjectRow)
                 If cDB.t42_UPDATE() Then funPROTOKOLL = True
             End If
         Catch ex As Exception
@@ -82,7 +84,7 @@ Public Class clsMESS
     End Function
 
     Public Function funPROTEXP(strPROT As String) As Boolean
-        Dim strEXPATH As String = strPcBASEPATH & "\PROTOKOLL.TXT"
+        Dim strEXPATH As String = IO.Path.Combine(IO.Path.GetDirectoryName(strPcBASEPATH), "PROTOKOLL.TXT")
         funPROTEXP = False
         strPROT = Replace(strPROT, "ü", "ue")
         strPROT = Replace(strPROT, "ä", "ae")
