@@ -184,16 +184,24 @@ Namespace Global.System.Data.OleDb
             adp.bldBUILDER = Me
         End Sub
 
+        ' Die Befehle, die der Builder von SQLite erzeugt; Update erzeugt sie bei jedem Aufruf neu
         Public Function GetInsertCommand() As OleDbCommand
-            Return adpADAPTER.SelectCommand
+            Return funBEFEHL(Function(bld) bld.GetInsertCommand())
         End Function
 
         Public Function GetUpdateCommand() As OleDbCommand
-            Return adpADAPTER.SelectCommand
+            Return funBEFEHL(Function(bld) bld.GetUpdateCommand())
         End Function
 
         Public Function GetDeleteCommand() As OleDbCommand
-            Return adpADAPTER.SelectCommand
+            Return funBEFEHL(Function(bld) bld.GetDeleteCommand())
+        End Function
+
+        Private Function funBEFEHL(funERZEUGEN As Func(Of SqliteCommandBuilder, SqliteCommand)) As OleDbCommand
+            If adpADAPTER Is Nothing Then Throw New InvalidOperationException("Der OleDbCommandBuilder hat keinen DataAdapter.")
+            Using adp As New SqliteDataAdapter(adpADAPTER.SelectCommand.funSQLITE()), bld As New SqliteCommandBuilder(adp)
+                Return New OleDbCommand(funERZEUGEN(bld).CommandText, adpADAPTER.SelectCommand.Connection)
+            End Using
         End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose
