@@ -1,10 +1,6 @@
 <Collection("Programm")>
 Public Class ExportTest
 
-    Private Function funZEILEN(strDATEI As String) As String()
-        Return File.ReadAllLines(strDATEI).Select(Function(z) funDECRYP(z)).ToArray
-    End Function
-
     <Fact>
     Public Sub ExportJeUhr_PersonalAuftraegeUndUrlaubsantraege()
         subAUFBAU()

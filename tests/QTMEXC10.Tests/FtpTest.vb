@@ -37,7 +37,7 @@ Public Class FtpTest
         Dim frm As frmMAIN = funSTART()
         Try
             Dim strADR As String = Path.Combine(strFTP, "QTIN", "U1_" & Format(Today, "yyMMdd") & ".ADR")
-            Assert.Equal({"P1|Mueller|Anna|12,5|3,25|0|"}, File.ReadAllLines(strADR).Select(Function(z) funDECRYP(z)).ToArray)
+            Assert.Equal({"P1|Mueller|Anna|12,5|3,25|0|"}, funZEILEN(strADR))
             Assert.Empty(Directory.GetFiles(Path.Combine(strPROG, "EXPORT"), "*ADR"))
         Finally
             subENDE(frm)

@@ -38,7 +38,7 @@ Public Class SftpTest
         Dim frm As frmMAIN = funSTART()
         Try
             Dim strADR As String = Path.Combine(strSFTP, "QTIN", "U1_" & Format(Today, "yyMMdd") & ".ADR")
-            Assert.Equal({"P1|Mueller|Anna|12,5|3,25|0|"}, File.ReadAllLines(strADR).Select(Function(z) funDECRYP(z)).ToArray)
+            Assert.Equal({"P1|Mueller|Anna|12,5|3,25|0|"}, funZEILEN(strADR))
             Assert.False(File.Exists(Path.Combine(strSFTP, "QTIN", "schreiben.txt")))
             Assert.Empty(Directory.GetFiles(Path.Combine(strPROG, "EXPORT"), "*ADR"))
         Finally

@@ -122,6 +122,11 @@ Public Module modUHRDATEIEN
         Return strDATEI
     End Function
 
+    ' Liest eine Uhrdatei entschlüsselt (funDECRYP)
+    Public Function funZEILEN(strDATEI As String) As String()
+        Return File.ReadAllLines(strDATEI).Select(Function(z) funDECRYP(z)).ToArray
+    End Function
+
     Public ReadOnly Property strIMPORT As String
         Get
             Return Path.Combine(strPROG, "IMPORT")
