@@ -215,9 +215,13 @@ Namespace Global.System.Data.OleDb
         Inherits SqliteFunction
         Public Overrides Function Invoke(args() As Object) As Object
             If args(1) Is Nothing OrElse args(1) Is DBNull.Value OrElse args(2) Is Nothing OrElse args(2) Is DBNull.Value Then Return DBNull.Value
-            Dim datVON As Date = Date.Parse(args(1).ToString, CultureInfo.InvariantCulture)
-            Dim datBIS As Date = Date.Parse(args(2).ToString, CultureInfo.InvariantCulture)
-            Return CLng((datBIS.Date - datVON.Date).TotalDays)
+            Return CLng((funDATUM(args(2)).Date - funDATUM(args(1)).Date).TotalDays)
+        End Function
+
+        ' SQLite reicht Datumsspalten als Date, Text (Now) als String herein
+        Private Shared Function funDATUM(objWERT As Object) As Date
+            If TypeOf objWERT Is Date Then Return CDate(objWERT)
+            Return Date.Parse(objWERT.ToString, CultureInfo.InvariantCulture)
         End Function
     End Class
 

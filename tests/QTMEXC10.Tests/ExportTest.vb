@@ -29,4 +29,21 @@ Public Class ExportTest
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Urlaubsantraege_beschiedeneNurBis65TageNachDemBescheid()
+        subAUFBAU()
+        subSTAMMDATEN(strNETZ)
+        For Each objTAGE As Object() In {New Object() {"P1", -10}, New Object() {"P2", -70}}
+            funSQL(strFIL, "INSERT INTO tblUrlaubsantrag (UAMANR, UASTORT, UAPNNR, UASTATUS, UAVONDAT, UAVONTYP, UABISDAT, UABISTYP, UAURLTYP, UABESCHDAT) VALUES ('1', '1', ?, 9, ?, 1, ?, 1, 1, ?)", objTAGE(0), #3/1/2027#, #3/2/2027#, Today.AddDays(CInt(objTAGE(1))))
+        Next
+        Dim frm As frmMAIN = funSTART()
+        Try
+            Dim strUAS() As String = funZEILEN(Path.Combine(strNETZ, "U1_" & Format(Today, "yyMMdd") & ".UAS"))
+            Assert.Single(strUAS)
+            Assert.StartsWith("P1|9|01.03.2027|", strUAS(0))
+        Finally
+            subENDE(frm)
+        End Try
+    End Sub
+
 End Class
