@@ -52,12 +52,12 @@ Namespace Global.sevSoft
         End Function
 
         ' Führt eine Anfrage aus; ein Fehler setzt ErrorMessage und gibt False zurück
-        Private Function funAUSFUEHREN(strPFAD As String, strMETHODE As String, Optional stmHOCH As Stream = Nothing, Optional stmRUNTER As Stream = Nothing) As Boolean
+        Private Function funAUSFUEHREN(strPFAD As String, strMETHODE As String, Optional strHOCHDATEI As String = Nothing, Optional stmRUNTER As Stream = Nothing) As Boolean
             ErrorMessage = ""
             Try
                 Dim req As FtpWebRequest = funREQUEST(strPFAD, strMETHODE)
-                If stmHOCH IsNot Nothing Then
-                    Using stmZIEL As Stream = req.GetRequestStream()
+                If strHOCHDATEI IsNot Nothing Then
+                    Using stmHOCH As FileStream = File.OpenRead(strHOCHDATEI), stmZIEL As Stream = req.GetRequestStream()
                         stmHOCH.CopyTo(stmZIEL)
                     End Using
                 End If
@@ -88,14 +88,7 @@ Namespace Global.sevSoft
         End Function
 
         Public Function FileUpload(strLOKAL As String, strREMOTE As String) As Boolean
-            Try
-                Using stmLOKAL As FileStream = File.OpenRead(strLOKAL)
-                    Return funAUSFUEHREN(strREMOTE, WebRequestMethods.Ftp.UploadFile, stmHOCH:=stmLOKAL)
-                End Using
-            Catch ex As Exception
-                ErrorMessage = ex.Message
-                Return False
-            End Try
+            Return funAUSFUEHREN(strREMOTE, WebRequestMethods.Ftp.UploadFile, strHOCHDATEI:=strLOKAL)
         End Function
 
         Public Function FileDelete(strREMOTE As String) As Boolean

@@ -73,16 +73,12 @@ Namespace Global.WinSCP
             Else
                 lstDATEIEN.Add({strLOKAL, strREMOTE})
             End If
-            For Each strPAAR() As String In lstDATEIEN
-                Try
-                    Using stm As FileStream = File.OpenRead(strPAAR(0))
-                        sftp.UploadFile(stm, strPAAR(1), True)
-                    End Using
-                    If bolLOESCHEN Then File.Delete(strPAAR(0))
-                Catch ex As Exception
-                    res.lstFEHLER.Add(ex)
-                End Try
-            Next
+            subUEBERTRAGEN(res, lstDATEIEN, Sub(strPAAR)
+                                                 Using stm As FileStream = File.OpenRead(strPAAR(0))
+                                                     sftp.UploadFile(stm, strPAAR(1), True)
+                                                 End Using
+                                                 If bolLOESCHEN Then File.Delete(strPAAR(0))
+                                             End Sub)
             Return res
         End Function
 
@@ -102,18 +98,25 @@ Namespace Global.WinSCP
             Catch ex As Exception
                 res.lstFEHLER.Add(ex)
             End Try
+            subUEBERTRAGEN(res, lstDATEIEN, Sub(strPAAR)
+                                                 Using stm As FileStream = File.Create(strPAAR(1))
+                                                     sftp.DownloadFile(strPAAR(0), stm)
+                                                 End Using
+                                                 If bolLOESCHEN Then sftp.DeleteFile(strPAAR(0))
+                                             End Sub)
+            Return res
+        End Function
+
+        ' Überträgt jedes Paar (Quelle, Ziel); ein Fehler wird gesammelt, die übrigen Dateien laufen weiter
+        Private Sub subUEBERTRAGEN(res As TransferOperationResult, lstDATEIEN As List(Of String()), subDATEI As Action(Of String()))
             For Each strPAAR() As String In lstDATEIEN
                 Try
-                    Using stm As FileStream = File.Create(strPAAR(1))
-                        sftp.DownloadFile(strPAAR(0), stm)
-                    End Using
-                    If bolLOESCHEN Then sftp.DeleteFile(strPAAR(0))
+                    subDATEI(strPAAR)
                 Catch ex As Exception
                     res.lstFEHLER.Add(ex)
                 End Try
             Next
-            Return res
-        End Function
+        End Sub
 
         ' Wie bei WinSCP: eine fehlende Datei ist kein Fehler
         Public Sub RemoveFiles(strPFAD As String)
