@@ -43,7 +43,7 @@ Public Class clsMESS
         Application.DoEvents()
         Try
             cDB.tPA_OPEN()
-            Dim msg As New System.Net.Mail.SmtpClient(cDB.ParameterSmtpServer)
+            Using msg As New System.Net.Mail.SmtpClient(cDB.ParameterSmtpServer)
             msg.Credentials = New System.Net.NetworkCredential(cDB.ParameterSmtpUser, cDB.ParameterSmtpPassword)
             If cDB.ParameterSmtpSsl = True Then
                 msg.EnableSsl = True
@@ -51,6 +51,7 @@ Public Class clsMESS
                 msg.EnableSsl = False
             End If
             msg.Send(cDB.ParameterSmtpUser, "info@vendor.example", "HINWEIS QUISY NT KUNDE !", strMAILBODY)
+            End Using
             sendERRMAIL = True
         Catch ex As Exception
             strPcERRMES = "QTMEXC10/Fehler beim Versenden Hinweis-Email: " & ex.Message & " / Ort: " & ex.StackTrace
@@ -101,6 +102,7 @@ Public Class clsMESS
         Else
             IO.File.AppendAllText(strEXPATH, strPROT)
         End If
+        funPROTEXP = True
     End Function
 
 End Class

@@ -76,11 +76,7 @@ Public Class frmMAIN
                 .HostName = strFTPADR
                 .UserName = strFTPUSR
                 .Password = strFTPPWD
-                If Len(strFTPFPT) = 0 Then
-                    .GiveUpSecurityAndAcceptAnySshHostKey = True
-                Else
-                    .SshHostKeyFingerprint = strFTPFPT
-                End If
+                .SshHostKeyFingerprint = strFTPFPT
             End With
 
             Using session As New WinSCP.Session
@@ -189,11 +185,7 @@ Public Class frmMAIN
                 .HostName = strFTPADR
                 .UserName = strFTPUSR
                 .Password = strFTPPWD
-                If Len(strFTPFPT) = 0 Then
-                    .GiveUpSecurityAndAcceptAnySshHostKey = True
-                Else
-                    .SshHostKeyFingerprint = strFTPFPT
-                End If
+                .SshHostKeyFingerprint = strFTPFPT
             End With
             strBUG = "FTP-580"
             strFTPDIR = System.IO.Path.Combine(strFTPSTA, "QTIN")
@@ -1141,7 +1133,7 @@ Public Class frmMAIN
                             '//============================================================
                             subPROTOKOLL("Daten an Stempeluhr senden")
                             strBUG = "AUS-128"
-                            strPcSQL = "Select tblStempeluhr.SUMANR, tblStempeluhr.SUSTORT, tblStempeluhr.SUNR, tblAuftrag.AUNR, tblAuftrag.AUBEZ "
+                            strPcSQL = "Select tblStempeluhr.SUMANR, tblStempeluhr.SUSTORT, tblStempeluhr.SUNR, tblAuftrag.AUNR, tblAuftrag.AUBEZ, tblStempeluhr.SUTRANSTYP "
                             strPcSQL = strPcSQL & "From tblAuftrag INNER JOIN tblStempeluhr On (tblAuftrag.AUSTORT = tblStempeluhr.SUSTORT) And "
                             strPcSQL = strPcSQL & "(tblAuftrag.AUMANR = tblStempeluhr.SUMANR) "
                             strPcSQL = strPcSQL & "ORDER BY tblStempeluhr.SUMANR, tblStempeluhr.SUSTORT, tblStempeluhr.SUNR;"
@@ -1155,6 +1147,24 @@ Public Class frmMAIN
                                     strBUG = "AUS-131"
                                     If (strFILADR <> .OrderDetailRow("SUNR").ToString) Then
                                         strBUG = "AUS-132"
+                                        ' .AUF-Datei der vorigen Uhr in Zielordner verschieben
+                                        Select Case intZAHL
+                                            Case Is = 1
+                                                If cDB.ProfileRow("PFEXPATH") IsNot System.DBNull.Value Then
+                                                    strFILADL = System.IO.Path.Combine(strDIR, strFILAUFTMP)
+                                                    If System.IO.File.Exists(strFILADL) Then
+                                                        System.IO.File.Delete(strFILADL)
+                                                    End If
+                                                    System.IO.File.Move(strFILUSTMP, strFILADL)
+                                                End If
+                                            Case Is = 2
+                                                If CBool(cDB.ProfileRow("PFSFTP")) = True Then
+                                                    Call subEXPSFTP(cDB.ProfileRow("PFFTPADR"), cDB.ProfileRow("PFFTPUSR"), cDB.ProfileRow("PFFTPPWD"), cDB.ProfileRow("PFFTPFPT").ToString, cDB.ProfileRow("PFFTPSTO").ToString)
+                                                Else
+                                                    Call subEXPFTP(cDB.ProfileRow("PFFTPADR"), cDB.ProfileRow("PFFTPUSR"), cDB.ProfileRow("PFFTPPWD"), cDB.ProfileRow("PFFTPSTO").ToString, strFILUSTMP)
+                                                End If
+                                        End Select
+                                        intZAHL = CInt(.OrderDetailRow("SUTRANSTYP"))
                                         strFILADR = .OrderDetailRow("SUNR").ToString
                                         strFILAUFTMP = strFILADR & "_" & Microsoft.VisualBasic.Format(Microsoft.VisualBasic.Today(), "yyMMdd") & ".AUF"
                                     End If
@@ -1441,6 +1451,7 @@ Public Class frmMAIN
             'hier auf Internet testen.
             If TestInternetConn() = "NO_INTERNET" Then
                 subPROTOKOLL("KEINE Verbindung zum FTP-Server" & strFTPADR)
+                oFTP.Dispose()
                 Exit Sub
             End If
 
@@ -1482,14 +1493,14 @@ Public Class frmMAIN
                             subPROTOKOLL(strTXT)
                             lblMESS.Text = "Datei " & strLOCFILE & " empfangen"
                             lblMESS.Refresh()
+                            strBUG = "FTP-190"
+                            oFTP.FileDelete(strREMFILE)
+                            strTXT = Now & " - " & strLOCFILE & " gelöscht."
+                            subPROTOKOLL(strTXT)
                         Else
                             strTXT = Now & " - F E H L E R   FTP-Download Datei " & strREMFILE & ": " & oFTP.ErrorMessage
                             subPROTOKOLL(strTXT)
                         End If
-                        strBUG = "FTP-190"
-                        oFTP.FileDelete(strREMFILE)
-                        strTXT = Now & " - " & strLOCFILE & " gelöscht."
-                        subPROTOKOLL(strTXT)
                     End If
                 Next
             End If
@@ -1497,6 +1508,7 @@ Public Class frmMAIN
             lblMESS.Text = "Verbindung zum FTP-Server ist geschlossen."
             lblMESS.Refresh()
         Catch ex As Exception
+            If oFTP IsNot Nothing Then oFTP.Dispose()
             strMELD = "QUISY time / Fehler beim Import FTP (" & strBUG & "): " & ex.Message & vbNewLine & "Grund: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbNewLine & "Quelle: " & ex.Source
             MessageBox.Show(strMELD)
             strTXT = Now & " - " & strMELD
@@ -1631,7 +1643,7 @@ Public Class frmMAIN
                                         If System.IO.File.Exists(strZ) = True Then
                                             If .tSUNR <> "" Then
                                                 strBUG = "BU-140-003"
-                                                Dim reader As New System.IO.StreamReader(strZ)
+                                                Using reader As New System.IO.StreamReader(strZ)
                                                 Dim intZAEHLER As Integer = 0
                                                 While True
                                                     strPcINH = reader.ReadLine
@@ -1746,7 +1758,7 @@ Public Class frmMAIN
                                                     End If
                                                 End While
                                                 reader.Close()
-                                                reader.Dispose()
+                                                End Using
                                             End If
                                             strBUG = "BU-140-012"
                                             System.IO.File.Delete(strZ)
@@ -1799,7 +1811,7 @@ Public Class frmMAIN
                                 strBUG = "BU-430-1"
                                 strDATUMN = "20" & strSPL(1)
                                 strDATUMN = Microsoft.VisualBasic.Right(strDATUMN, 2) & "." & Mid(strDATUMN, 5, 2) & "." & Microsoft.VisualBasic.Left(strDATUMN, 4)
-                                Dim reader As New System.IO.StreamReader(strZ)
+                                Using reader As New System.IO.StreamReader(strZ)
                                 Dim intZAEHLER As Integer = 0
                                 While True
                                     strPcINH = reader.ReadLine
@@ -1884,7 +1896,7 @@ Public Class frmMAIN
                                     End If
                                 End While
                                 reader.Close()
-                                reader.Dispose()
+                                End Using
                             Else
                                 subPROTOKOLL("Stempeluhr nicht gefunden: " & .tSUNR)
                             End If

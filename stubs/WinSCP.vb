@@ -23,7 +23,6 @@ Namespace Global.WinSCP
         Public Property HostName As String
         Public Property UserName As String
         Public Property Password As String
-        Public Property GiveUpSecurityAndAcceptAnySshHostKey As Boolean
         Public Property SshHostKeyFingerprint As String = ""
     End Class
 
@@ -50,11 +49,9 @@ Namespace Global.WinSCP
 
         Public Sub Open(opt As SessionOptions)
             sftp = New SftpClient(opt.HostName, opt.UserName, opt.Password)
-            If Not opt.GiveUpSecurityAndAcceptAnySshHostKey Then
-                ' Fingerabdruck wie bei WinSCP: "Typ Bits SHA256" oder "SHA256:..."
-                Dim strFPT As String = opt.SshHostKeyFingerprint.Split(" "c).Last.Replace("SHA256:", "").TrimEnd("="c)
-                AddHandler sftp.HostKeyReceived, Sub(s, e) e.CanTrust = (e.FingerPrintSHA256.TrimEnd("="c) = strFPT)
-            End If
+            ' Fingerabdruck wie bei WinSCP: "Typ Bits SHA256" oder "SHA256:..."; ohne ihn wird kein Schlüssel angenommen
+            Dim strFPT As String = opt.SshHostKeyFingerprint.Split(" "c).Last.Replace("SHA256:", "").TrimEnd("="c)
+            AddHandler sftp.HostKeyReceived, Sub(s, e) e.CanTrust = (strFPT <> "" AndAlso e.FingerPrintSHA256.TrimEnd("="c) = strFPT)
             sftp.Connect()
         End Sub
 

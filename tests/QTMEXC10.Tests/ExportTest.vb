@@ -18,12 +18,12 @@ Public Class ExportTest
             For Each strUHR As String In {"U1", "U2"}
                 Dim strADR() As String = funZEILEN(Path.Combine(strNETZ, strUHR & "_" & strTAG & ".ADR"))
                 Assert.Equal({"P1|Mueller|Anna|12,5|3,25|0|", "P2|Schmidt|Bernd|12,5|3,25|0|"}, strADR)
-                Assert.Equal({"A1|Montage|"}, funZEILEN(Path.Combine(strPROG, "EXPORT", strUHR & "_" & strTAG & ".AUF")))
+                Assert.Equal({"A1|Montage|"}, funZEILEN(Path.Combine(strNETZ, strUHR & "_" & strTAG & ".AUF")))
                 Dim strUAS() As String = funZEILEN(Path.Combine(strNETZ, strUHR & "_" & strTAG & ".UAS"))
                 Assert.Single(strUAS)
                 Assert.StartsWith("P1|1|01.02.2027|1|05.02.2027|1|1|01.12.2026|", strUAS(0))
             Next
-            Assert.Empty(Directory.GetFiles(Path.Combine(strPROG, "EXPORT"), "*ADR"))
+            Assert.Empty(Directory.GetFiles(Path.Combine(strPROG, "EXPORT")))
         Finally
             subENDE(frm)
         End Try

@@ -32,13 +32,20 @@ Public Class FtpTest
     End Sub
 
     <Fact>
-    Public Sub FtpExport_PersonaldatenEinerTyp2UhrKommenAlsAdrInQTIN()
+    Public Sub FtpExport_PersonalAuftraegeUndUrlaubsantraegeJederTyp2UhrKommenInQTIN()
         subFTPPROFIL(2)
+        funSQL(strFIL, "INSERT INTO tblStempeluhr (SUNR, SUMANR, SUSTORT, SUDEAKTIV, SUTRANSTYP) VALUES ('U2', '1', '1', 0, 2)")
+        funSQL(strFIL, "INSERT INTO tblAuftrag (AUMANR, AUSTORT, AUNR, AUBEZ) VALUES ('1', '1', 'A1', 'Montage')")
+        funSQL(strFIL, "INSERT INTO tblUrlaubsantrag (UAMANR, UASTORT, UAPNNR, UASTATUS, UAVONDAT, UAVONTYP, UABISDAT, UABISTYP, UAURLTYP) VALUES ('1', '1', 'P1', 1, ?, 1, ?, 1, 1)", #2/1/2027#, #2/5/2027#)
         Dim frm As frmMAIN = funSTART()
         Try
-            Dim strADR As String = Path.Combine(strFTP, "QTIN", "U1_" & Format(Today, "yyMMdd") & ".ADR")
-            Assert.Equal({"P1|Mueller|Anna|12,5|3,25|0|"}, funZEILEN(strADR))
-            Assert.Empty(Directory.GetFiles(Path.Combine(strPROG, "EXPORT"), "*ADR"))
+            For Each strUHR As String In {"U1", "U2"}
+                Dim strQTIN As String = Path.Combine(strFTP, "QTIN", strUHR & "_" & Format(Today, "yyMMdd"))
+                Assert.Equal({"P1|Mueller|Anna|12,5|3,25|0|"}, funZEILEN(strQTIN & ".ADR"))
+                Assert.Equal({"A1|Montage|"}, funZEILEN(strQTIN & ".AUF"))
+                Assert.StartsWith("P1|1|01.02.2027|1|05.02.2027|", funZEILEN(strQTIN & ".UAS").Single)
+            Next
+            Assert.Empty(Directory.GetFiles(Path.Combine(strPROG, "EXPORT")))
         Finally
             subENDE(frm)
         End Try

@@ -87,7 +87,7 @@ Public Class MeldungTest
             Dim dtPR As DataTable = funSQL(strFIL, "SELECT PRTEXT, PRERR, PRRSLT, PROBJ FROM tblPROTOKOLL ORDER BY PRLFDNR")
             Assert.Equal({"erster Eintrag", "zweiter Eintrag"}, dtPR.Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString).ToArray)
             Assert.Equal({"AUS-101", "6", "30100"}, {dtPR.Rows(1)(1).ToString, dtPR.Rows(1)(2).ToString, dtPR.Rows(1)(3).ToString})
-            cMES.funPROTEXP("Prüfung Größe")
+            Assert.True(cMES.funPROTEXP("Prüfung Größe"))
             Assert.Equal("Pruefung Groesse" & Environment.NewLine, File.ReadAllText(Path.Combine(strDATEN, "PROTOKOLL.TXT")))
         Finally
             subENDE(frm)

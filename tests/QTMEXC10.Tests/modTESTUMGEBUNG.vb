@@ -103,6 +103,22 @@ Public Module modTESTUMGEBUNG
         Return funBEDINGUNG()
     End Function
 
+    ' Schließt jede MessageBox, die während der Aktion erscheint, und gibt ihre Texte zurück
+    Public Function funMELDUNGEN(subAKTION As Action) As List(Of String)
+        Dim lstTEXTE As New List(Of String)
+        Using tmr As New Timer With {.Interval = 100}
+            AddHandler tmr.Tick, Sub()
+                                     For Each frmM As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.Visible).ToArray
+                                         lstTEXTE.Add(CStr(funFELD(frmM, "msgbox_text")))
+                                         frmM.Close()
+                                     Next
+                                 End Sub
+            tmr.Start()
+            subAKTION()
+        End Using
+        Return lstTEXTE
+    End Function
+
     Public Function funFELD(obj As Object, strNAME As String) As Object
         Return obj.GetType.GetField(strNAME, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(obj)
     End Function
