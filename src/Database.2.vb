@@ -354,10 +354,10 @@ Partial Public Class Database
                 Else
                     tBUKKERNEND = BookingCalendarRow("BKKERNEND")
                 End If
-                If BookingCalendarRow("BKZEND") Is System.DBNull.Value Then
+                If BookingCalendarRow("BKZAEND") Is System.DBNull.Value Then
                     BookingCalendarPeriodEnd = 0
                 Else
-                    BookingCalendarPeriodEnd = BookingCalendarRow("BKZEND")
+                    BookingCalendarPeriodEnd = BookingCalendarRow("BKZAEND")
                 End If
 
                 If BookingCalendarRow("BKSANF") Is System.DBNull.Value Then
@@ -617,24 +617,24 @@ Partial Public Class Database
 #End Region
 
     ''' <summary>
-    ''' Runs a statement that returns no rows through ExecuteCommand on FileConnection. The
-    ''' connection is opened here because ExecuteNonQuery, unlike Fill, does not open it by itself.
-    ''' It must therefore be closed when the call starts; otherwise Open throws and the outer
-    ''' handler returns False. The statement executed is whatever CommandText the command holds on
-    ''' entry.
+    ''' Runs the statement in strPcSQL, which returns no rows, through ExecuteCommand on
+    ''' FileConnection. The connection is opened here because ExecuteNonQuery, unlike Fill, does not
+    ''' open it by itself. It must therefore be closed when the call starts; otherwise Open throws
+    ''' and the outer handler returns False. A failing statement closes it again and returns False.
     ''' </summary>
     Public Function tFIL_EXECUTE() As Boolean
         Try
             ExecuteCommand.Connection = FileConnection
             ExecuteCommand.Connection.Open()
             Try
+                ExecuteCommand.CommandText = strPcSQL
                 ExecuteCommand.ExecuteNonQuery()
                 ExecuteCommand.Connection.Close()
-                ExecuteCommand.CommandText = strPcSQL
             Catch ex As Exception
+                ExecuteCommand.Connection.Close()
                 strPcERRMES = "QTMEXC10/Error EXECUTE QTMFIL10: " + ex.Message + vbLf + "Reason: " + Right(ex.StackTrace, 51) + vbLf + "Source: " + ex.Source
                 MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                tFIL_EXECUTE = False
+                Return False
             End Try
 
             Return True

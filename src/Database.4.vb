@@ -609,6 +609,7 @@ Partial Public Class Database
 
         Try
             tSOBEZ = ""
+            tSOBULA = ""
             '  Datenrow finden
             SpecialOrderRow = SpecialOrderTable.Rows.Find(CStr(tSONR))
 
@@ -732,6 +733,8 @@ Partial Public Class Database
                 End If
             Else
                 tSUNR = ""
+                tSUMANR = ""
+                tSUSTORT = ""
                 tSUBEZ = ""
                 tSUTRANSDAT = Nothing
                 tSUDEAKTIV = False

@@ -682,8 +682,6 @@ Partial Public Class Database
 
     Public Function tPK_FIND() As Boolean
         Try
-            PersonnelCardTable.Clear()
-
             'Suche nach PrimaryKey
             PersonnelCardRow = PersonnelCardTable.Rows.Find(New Object() {strPcMANR, strPcSTORT, PersonNumber, lngPcDATUM})
 

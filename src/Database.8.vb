@@ -125,11 +125,12 @@ Partial Public Class Database
                 cBak.CommandText = strPcSQL
                 Try
                     ' An error raised by the statement itself is handled by this inner Catch,
-                    ' which leaves through Exit Function. The Using block still disposes the
-                    ' command on that way out.
+                    ' which closes the connection and leaves through Exit Function. The Using
+                    ' block still disposes the command on that way out.
                     cBak.ExecuteNonQuery()
                     cBak.Connection.Close()
                 Catch ex As Exception : strPcERRMES = "QTMEXC10/Error EXECUTE QTMTMP10: " & ex.Message & vbLf & "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 51) & vbLf & "Source: " & ex.Source
+                    cBak.Connection.Close()
                     MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     tTMP_EXECUTE = False
                     Exit Function
@@ -159,7 +160,7 @@ Partial Public Class Database
                 .CommandType = CommandType.TableDirect
             End With
             DayPlanAdapter.SelectCommand = DayPlanCommand
-            DailyAttendanceAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+            DayPlanAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
             DayPlanAdapter.Fill(DayPlanTable)
 
         Catch ex As Exception : strPcERRMES = "QTMEXC10/Error ttmpPersKalender_OPEN: " & ex.Message & vbLf & "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & "Source: " & ex.Source
@@ -357,9 +358,9 @@ Partial Public Class Database
     Public Function tZT_OPEN_SQL() As Boolean
         tZT_OPEN_SQL = True
         ' CRECOMM receives the statement in strPcSQL together with TimeModelNumber and
-        ' TimeModelScheduleDay. Unlike tZM_OPEN_SQL, the detail table is not cleared before the
-        ' fill, so rows from an earlier call remain.
+        ' TimeModelScheduleDay. Like tZM_OPEN_SQL, the detail table is cleared before the fill.
         TimeModelScheduleDetailCommand = CRECOMM(strPcSQL, TimeModelNumber, TimeModelScheduleDay)
+        TimeModelScheduleDetailTable.Clear()
         Try
             TimeModelScheduleDetailAdapter.SelectCommand = TimeModelScheduleDetailCommand
             TimeModelScheduleDetailAdapter.Fill(TimeModelScheduleDetailTable)

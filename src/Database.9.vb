@@ -173,6 +173,7 @@ Partial Public Class Database
                             cmALT.Connection.Close()
                             funCREFLD = True
                         Catch ex As Exception
+                            cmALT.Connection.Close()
                             ' Only the file-database branch also keeps the error text in
                             ' strPcERRTXT for later use.
                             strPcERRTXT = "Fehler beim Erweitern Tabelle " & strTABELLE & " " & vbNewLine & ex.Message
@@ -187,6 +188,7 @@ Partial Public Class Database
                             cmALT.Connection.Close()
                             funCREFLD = True
                         Catch ex As Exception
+                            cmALT.Connection.Close()
                             MsgBox("Fehler beim Erweitern Tabelle " & strTABELLE & " " & vbNewLine & ex.Message)
                         End Try
                     Case 3
@@ -198,6 +200,7 @@ Partial Public Class Database
                             cmALT.Connection.Close()
                             funCREFLD = True
                         Catch ex As Exception
+                            cmALT.Connection.Close()
                             MsgBox("Fehler beim Erweitern Tabelle " & strTABELLE & " " & vbNewLine & ex.Message)
                         End Try
                 End Select
