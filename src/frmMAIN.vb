@@ -1757,7 +1757,6 @@ Public Class frmMAIN
                                                         End If
                                                     End If
                                                 End While
-                                                reader.Close()
                                                 End Using
                                             End If
                                             strBUG = "BU-140-012"
@@ -1895,7 +1894,6 @@ Public Class frmMAIN
                                         .tUA_UPDATE()
                                     End If
                                 End While
-                                reader.Close()
                                 End Using
                             Else
                                 subPROTOKOLL("Stempeluhr nicht gefunden: " & .tSUNR)

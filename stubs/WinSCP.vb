@@ -51,7 +51,7 @@ Namespace Global.WinSCP
             sftp = New SftpClient(opt.HostName, opt.UserName, opt.Password)
             ' Fingerabdruck wie bei WinSCP: "Typ Bits SHA256" oder "SHA256:..."; ohne ihn wird kein Schlüssel angenommen
             Dim strFPT As String = opt.SshHostKeyFingerprint.Split(" "c).Last.Replace("SHA256:", "").TrimEnd("="c)
-            AddHandler sftp.HostKeyReceived, Sub(s, e) e.CanTrust = (strFPT <> "" AndAlso e.FingerPrintSHA256.TrimEnd("="c) = strFPT)
+            AddHandler sftp.HostKeyReceived, Sub(s, e) e.CanTrust = (e.FingerPrintSHA256.TrimEnd("="c) = strFPT)
             sftp.Connect()
         End Sub
 
