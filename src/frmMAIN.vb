@@ -4,8 +4,6 @@ Imports System.Data
 Imports System.Data.OleDb
 Imports System.Security
 Imports System.Xml
-Imports sev.Lock
-Imports sev.FTP10
 Imports WinSCP
 
 Public Class frmMAIN
@@ -41,9 +39,6 @@ Public Class frmMAIN
 
     Private Sub subIMPSFTP(ByVal strFTPADR As String, ByVal strFTPUSR As String, ByVal strFTPPWD As String, ByVal strFTPFPT As String, ByVal strFTPSTA As String)
         Dim strREMFILE As String
-        Dim strLOCFILE As String
-        Dim strFILE As String
-        Dim strZIEL, strZIELL, strZIELR, strZIELRL As String
         Dim strFTPLOCFILE As String
         Dim strFTPREMFILD As String
         Dim strFTPREMFILE As String
@@ -148,11 +143,7 @@ Public Class frmMAIN
 
         If strFTPADR = "" Then Exit Sub
 
-        Dim strLOCFILE As String
-        Dim strTFILE As String
-        Dim strFILE As String
         Dim strFTPDIR As String
-        Dim strZIEL, strZIELL, strZIELR, strZIELRL As String
         Dim strFTPREMFILEL As String
         Dim strFTPREMFILE As String
         Dim strFTPLOCFILE As String
@@ -269,12 +260,7 @@ Public Class frmMAIN
 
     Private Sub frmMAIN_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim xmlConfig As XmlReader
-        Dim strPFAD As String
-        Dim strBASEPATH As String
-        Dim strPROGPATH As String
-        Dim intIVAL As Integer
         Dim strTBASE As String
-        Dim bolTBASE As Boolean
 
         Try
             strPcACCNAME = funCHR(36)
@@ -858,14 +844,10 @@ Public Class frmMAIN
         Dim intAUTRANS As Integer
         Dim strFILUSTMP As String = ""
         Dim strFILNADTMP As String = ""
-        Dim strFILNADNAM As String = ""
         Dim strFILAUFTMP As String = ""
         Dim strFILADR As String = ""
-        Dim strFILADL, srtFILADD As String
+        Dim strFILADL As String
         Dim intZAHL As Integer = 0
-        Dim strPROGNAM As String = "+qsytime"
-        Dim strMANR As String
-        Dim strSTORT As String
         Dim strDIR As String = ""
 
         Try
@@ -1439,8 +1421,7 @@ Public Class frmMAIN
     Private Sub subIMPFTP(ByVal strFTPADR As String, ByVal strFTPUSR As String, ByVal strFTPPWD As String, ByVal strFTPSTA As String)
         Dim strREMFILE As String
         Dim strLOCFILE As String
-        Dim strFILE As String
-        Dim strZIEL, strZIELL, strZIELR, strZIELRL As String
+        Dim strZIEL As String
 
         Try
 
@@ -1517,10 +1498,7 @@ Public Class frmMAIN
     End Sub
 
     Private Sub subIMPNETZ(ByVal strDIRNETZ As String)
-        Dim strREMFILE As String
         Dim strLOCFILE As String
-        Dim strFILE As String
-        Dim unc As String
 
 
         Try
@@ -1571,11 +1549,10 @@ Public Class frmMAIN
     End Sub
 
     Private Sub subBUCHEN()
-        Dim strPRE As String = Chr(9)
         Dim strMANR, strSTORT As String
         Dim strPNNR As String
         Dim lngKEY As Long
-        Dim strDATUM, strDATUMZ, strDATUMN As String
+        Dim strDATUM, strDATUMN As String
         Dim strZEIT1, strZEIT2 As String
         Dim strKOMM As String
         Dim strZ As String
@@ -1583,17 +1560,6 @@ Public Class frmMAIN
         Dim strSPLINH() As String
         Dim intWOD As Integer
         Dim datDATUM As Date
-        Dim strERFDAT As String
-        Dim strABGDAT As String
-        Dim strBESDAT As String
-        Dim strENTDAT As String
-        Dim strUARVOND As String
-        Dim strUARVONT As String
-        Dim strUARBISD As String
-        Dim strUARBIST As String
-        Dim strUARTYP As String
-        Dim strUARGRU As String
-        Dim strUARSTA As String
         Dim strKeyPrim As String
 
 
@@ -1644,7 +1610,6 @@ Public Class frmMAIN
                                             If .tSUNR <> "" Then
                                                 strBUG = "BU-140-003"
                                                 Using reader As New System.IO.StreamReader(strZ)
-                                                Dim intZAEHLER As Integer = 0
                                                 While True
                                                     strPcINH = reader.ReadLine
                                                     If IsNothing(strPcINH) Then
@@ -1811,7 +1776,6 @@ Public Class frmMAIN
                                 strDATUMN = "20" & strSPL(1)
                                 strDATUMN = Microsoft.VisualBasic.Right(strDATUMN, 2) & "." & Mid(strDATUMN, 5, 2) & "." & Microsoft.VisualBasic.Left(strDATUMN, 4)
                                 Using reader As New System.IO.StreamReader(strZ)
-                                Dim intZAEHLER As Integer = 0
                                 While True
                                     strPcINH = reader.ReadLine
                                     If IsNothing(strPcINH) Then
