@@ -71,7 +71,7 @@ Partial Public Class Database
             ' The builder generates the INSERT, UPDATE and DELETE statements from the adapter's
             ' select command when Update runs, and those statements need the key column in the
             ' selected data. The shared field then refers to this adapter's builder.
-            Me.SharedCommandBuilder = New OleDbCommandBuilder(Me.LeaveEntitlementAdapter)
+            SharedCommandBuilder = New OleDbCommandBuilder(Me.LeaveEntitlementAdapter)
             '3. Update - the adapter writes the DataTable back to the table
             Me.LeaveEntitlementAdapter.Update(Me.LeaveEntitlementTable)
 
@@ -232,7 +232,7 @@ Partial Public Class Database
 
         Try
 
-            Me.SharedCommandBuilder = New OleDbCommandBuilder(Me.AbsenceAdapter)
+            SharedCommandBuilder = New OleDbCommandBuilder(Me.AbsenceAdapter)
             '3. Update - the adapter writes the DataTable back to the table
             Me.AbsenceAdapter.Update(Me.AbsenceTable)
 
@@ -376,7 +376,7 @@ Partial Public Class Database
 
         Try
 
-            Me.SharedCommandBuilder = New OleDbCommandBuilder(Me.DailyAttendanceAdapter)
+            SharedCommandBuilder = New OleDbCommandBuilder(Me.DailyAttendanceAdapter)
             '3. Update - the adapter writes the DataTable back to the table
             Me.DailyAttendanceAdapter.Update(Me.DailyAttendanceTable)
 
@@ -493,7 +493,7 @@ Partial Public Class Database
 
             ' The shared builder field now refers to this adapter's builder, replacing the one set
             ' by any earlier UPDATE method.
-            Me.SharedCommandBuilder = New OleDbCommandBuilder(Me.ClockInAdapter)
+            SharedCommandBuilder = New OleDbCommandBuilder(Me.ClockInAdapter)
             '3. Update - the adapter writes the DataTable back to the table
             Me.ClockInAdapter.Update(Me.ClockInTable)
 
@@ -590,7 +590,7 @@ Partial Public Class Database
 
             ' Update depends on the select command tAM_OPEN assigned, so the monthly table must
             ' have been opened first.
-            Me.SharedCommandBuilder = New OleDbCommandBuilder(Me.MonthlyAttendanceAdapter)
+            SharedCommandBuilder = New OleDbCommandBuilder(Me.MonthlyAttendanceAdapter)
             '3. Update - the adapter writes the DataTable back to the table
             Me.MonthlyAttendanceAdapter.Update(Me.MonthlyAttendanceTable)
 

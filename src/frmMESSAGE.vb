@@ -50,17 +50,17 @@ Public Class frmMESSAGE
     End Sub
     Private Sub but03_Click(sender As Object, e As System.EventArgs) Handles but03.Click
         If chk04.CheckState = CheckState.Checked Then cMES.sendERRMAIL(txt02.Text)
-        intRESP = 6
+        intRESP = MsgBoxResult.Yes
         Me.Close()
     End Sub
-    Private Sub but02Click(sender As Object, e As System.EventArgs) Handles but02.Click
+    Private Sub but02_Click(sender As Object, e As System.EventArgs) Handles but02.Click
         If chk04.CheckState = CheckState.Checked Then cMES.sendERRMAIL(txt02.Text)
-        intRESP = 7
+        intRESP = MsgBoxResult.No
         Me.Close()
     End Sub
-    Private Sub but01Click(sender As Object, e As System.EventArgs) Handles but01.Click
+    Private Sub but01_Click(sender As Object, e As System.EventArgs) Handles but01.Click
         If chk04.CheckState = CheckState.Checked Then cMES.sendERRMAIL(txt02.Text)
-        intRESP = 2
+        intRESP = MsgBoxResult.Cancel
         Me.Close()
     End Sub
 End Class
