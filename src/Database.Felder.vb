@@ -141,7 +141,7 @@ Partial Public Class Database
     ''' </summary>
     Public tBKDATUM As Long
     Public BookingPersonId As Long          'Personal_ID
-    Public BookingEmployeeNumber As String        'Mandant
+    Public BookingClientNumber As String        'Mandant
     Public tBKSTORT As String       'Standort
     Public BookingKey As Long           'Key
     Public BookingCostCenter As String        'Kostenstelle
@@ -586,12 +586,12 @@ Partial Public Class Database
     '****************************************************************************
     '*  MA-Daten (Mandanten)
     '****************************************************************************
-    Public EmployeeRow As DataRow
+    Public ClientRow As DataRow
     ''' <summary>
-    ''' EmployeeDataSet follows the same rule as ShiftPlanDataSet: EmployeeTable can join it only if
+    ''' ClientDataSet follows the same rule as ShiftPlanDataSet: ClientTable can join it only if
     ''' it is not already part of another DataSet.
     ''' </summary>
-    Public EmployeeDataSet As DataSet
+    Public ClientDataSet As DataSet
 
     '** Tabellenfelder **
     Public tMANR As String          'Mandant-Nr.
@@ -635,7 +635,7 @@ Partial Public Class Database
 
     '** Tabellenfelder **
     Public ProfileSequence As Long         'LfdNr.
-    Public ProfileEmployeeNumber As String        'Mandant
+    Public ProfileClientNumber As String        'Mandant
     Public tPFSTORT As String       'Standort
     ''' <summary>
     ''' ProfilePersonNumber is Long, while PersonNumber and the other personnel-number fields are
@@ -761,7 +761,7 @@ Partial Public Class Database
 
     '** Tabellenfelder **
     Public tPKID As Long        'ID
-    Public PersonnelCardEmployeeNumber As String    'Mandant
+    Public PersonnelCardClientNumber As String    'Mandant
     Public tPKSTORT As String    'Standort
     Public PersonnelCardPersonNumber As String    'Personal-Nr.
     Public tPKDATUM As Integer      'Datum
@@ -837,7 +837,7 @@ Partial Public Class Database
 
     '** Tabellenfelder **
     Public TimeModelSequence As Long        'Zeitmodell-Lfd-Nr.
-    Public TimeModelEmployeeNumber As String        'Mandant
+    Public TimeModelClientNumber As String        'Mandant
     Public tZMSTORT As String        'Standort
     Public TimeModelNumber As String        'Zeitmodell-Nr.
     Public TimeModelDescription As String        'Bezeichnung

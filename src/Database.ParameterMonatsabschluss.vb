@@ -203,20 +203,20 @@ Partial Public Class Database
         End Try
     End Function
     Public Function tMA_OPEN() As Boolean
-        ' Loads all of tblMandant over FileConnection into EmployeeTable with its key, so tMA_FIND
+        ' Loads all of tblMandant over FileConnection into ClientTable with its key, so tMA_FIND
         ' can look up a client by number.
         Try
-            With EmployeeCommand
+            With ClientCommand
                 .Connection = FileConnection
                 .CommandText = "tblMandant"
                 .CommandType = CommandType.TableDirect
             End With
-            With EmployeeAdapter
-                .SelectCommand = EmployeeCommand
+            With ClientAdapter
+                .SelectCommand = ClientCommand
             End With
-            EmployeeAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+            ClientAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
             ' As in tPA_OPEN, no Clear precedes Fill, so repeated opens merge rows by key.
-            EmployeeAdapter.Fill(EmployeeTable)
+            ClientAdapter.Fill(ClientTable)
             tMA_OPEN = True
             Exit Function
         Catch ex As Exception
@@ -229,12 +229,12 @@ Partial Public Class Database
     End Function
     Public Function tMA_FIND() As Boolean
         ' Looks up the client whose key equals tMANR. A missing client is not an error:
-        ' EmployeeRow becomes Nothing and the result is still True, so callers must test
-        ' EmployeeRow themselves.
+        ' ClientRow becomes Nothing and the result is still True, so callers must test
+        ' ClientRow themselves.
         Try
-            ' Find throws MissingPrimaryKeyException if tMA_OPEN has not filled EmployeeTable with
+            ' Find throws MissingPrimaryKeyException if tMA_OPEN has not filled ClientTable with
             ' a key first.
-            EmployeeRow = EmployeeTable.Rows.Find(tMANR)
+            ClientRow = ClientTable.Rows.Find(tMANR)
             tMA_FIND = True
             Exit Function
         Catch ex As Exception
@@ -252,27 +252,27 @@ Partial Public Class Database
         Try
             ' The builder's commands are assigned to the adapter explicitly. Each Update call
             ' below therefore uses the same generated INSERT, UPDATE and DELETE statements.
-            SharedCommandBuilder = New OleDbCommandBuilder(EmployeeAdapter)
-            EmployeeAdapter.UpdateCommand = SharedCommandBuilder.GetUpdateCommand
-            EmployeeAdapter.InsertCommand = SharedCommandBuilder.GetInsertCommand
-            EmployeeAdapter.DeleteCommand = SharedCommandBuilder.GetDeleteCommand
+            SharedCommandBuilder = New OleDbCommandBuilder(ClientAdapter)
+            ClientAdapter.UpdateCommand = SharedCommandBuilder.GetUpdateCommand
+            ClientAdapter.InsertCommand = SharedCommandBuilder.GetInsertCommand
+            ClientAdapter.DeleteCommand = SharedCommandBuilder.GetDeleteCommand
             ' Update accepts each row it saves, so an added row becomes Unchanged. It is not
             ' picked up again by the ModifiedCurrent selection that follows.
-            rows = EmployeeTable.Select("", "", DataViewRowState.Added)
+            rows = ClientTable.Select("", "", DataViewRowState.Added)
             If rows.Length > 0 Then
-                EmployeeAdapter.Update(rows)
+                ClientAdapter.Update(rows)
             End If
             ' ModifiedCurrent returns rows edited since the last AcceptChanges, in their current
             ' version.
-            rows = EmployeeTable.Select("", "", DataViewRowState.ModifiedCurrent)
+            rows = ClientTable.Select("", "", DataViewRowState.ModifiedCurrent)
             If rows.Length > 0 Then
-                EmployeeAdapter.Update(rows)
+                ClientAdapter.Update(rows)
             End If
             ' Deleted rows are only visible through this state filter. After Update they are
-            ' detached from EmployeeTable.
-            rows = EmployeeTable.Select("", "", DataViewRowState.Deleted)
+            ' detached from ClientTable.
+            rows = ClientTable.Select("", "", DataViewRowState.Deleted)
             If rows.Length > 0 Then
-                EmployeeAdapter.Update(rows)
+                ClientAdapter.Update(rows)
             End If
             tMA_UPDATE = True
             Exit Function
@@ -286,10 +286,10 @@ Partial Public Class Database
     End Function
     Public Function tMA_CLOSE() As Boolean
         Try
-            EmployeeCommand.Dispose()
-            EmployeeAdapter.Dispose()
-            EmployeeTable.Clear()
-            EmployeeTable.Dispose()
+            ClientCommand.Dispose()
+            ClientAdapter.Dispose()
+            ClientTable.Clear()
+            ClientTable.Dispose()
             tMA_CLOSE = True
             Exit Function
         Catch ex As Exception

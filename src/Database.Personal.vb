@@ -689,7 +689,7 @@ Partial Public Class Database
             ' null remark becomes "".
             If Not (PersonnelCardRow Is Nothing) Then
                 tPKID = PersonnelCardRow("PKID")
-                PersonnelCardEmployeeNumber = PersonnelCardRow("PKMANR")
+                PersonnelCardClientNumber = PersonnelCardRow("PKMANR")
                 tPKSTORT = PersonnelCardRow("PKSTORT")
                 PersonnelCardPersonNumber = PersonnelCardRow("PKPNNR")
                 tPKDATUM = PersonnelCardRow("PKDATUM")

@@ -58,7 +58,7 @@ Partial Public Class Database
     Public CalendarWeekSequence As Int32
     Public tKWNAME As String
     Public CalendarWeekCode As String
-    Public CalendarWeekEmployeeNumber As String
+    Public CalendarWeekClientNumber As String
     Public tKWSTORT As String
 #End Region
 
@@ -476,13 +476,13 @@ Partial Public Class Database
                 CalendarWeekSequence = CInt(CalendarWeekRow.Item("KWLFDNR"))
                 tKWNAME = CalendarWeekRow.Item("KWNAME").ToString
                 CalendarWeekCode = CalendarWeekRow.Item("KWKENN").ToString
-                CalendarWeekEmployeeNumber = CalendarWeekRow.Item("KWMANR").ToString
+                CalendarWeekClientNumber = CalendarWeekRow.Item("KWMANR").ToString
                 tKWSTORT = CalendarWeekRow.Item("KWSTORT").ToString
             Else
                 CalendarWeekSequence = 0
                 tKWNAME = ""
                 CalendarWeekCode = ""
-                CalendarWeekEmployeeNumber = ""
+                CalendarWeekClientNumber = ""
                 tKWSTORT = ""
             End If
 

@@ -187,9 +187,9 @@ Partial Public Class Database
     Private LicenseCommand As New OleDbCommand
     Private LicenseAdapter As New OleDbDataAdapter
     Private LicenseTable As New DataTable
-    Private EmployeeCommand As New OleDbCommand
-    Private EmployeeAdapter As New OleDbDataAdapter
-    Private EmployeeTable As New DataTable
+    Private ClientCommand As New OleDbCommand
+    Private ClientAdapter As New OleDbDataAdapter
+    Private ClientTable As New DataTable
     Private MonthlySummaryCommand As New OleDbCommand
     Private MonthlySummaryAdapter As New OleDbDataAdapter
     Private MonthlySummaryTable As New DataTable
