@@ -430,7 +430,7 @@ Partial Public Class Database
     '****************************************************************************
     '*  ACF-Daten (Codes je Auftrag)                                            *
     '****************************************************************************
-    Public AccountDetailRow As DataRow
+    Public AccessControlDetailRow As DataRow
 
     '** Tabellenfelder **
 

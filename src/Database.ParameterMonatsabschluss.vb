@@ -630,27 +630,27 @@ Partial Public Class Database
         Try
             ' Empties AccessControl data and drops any earlier key before refilling, so each open
             ' starts from the current database rows.
-            AccountTable.Clear()
+            AccessControlTable.Clear()
             ' Clearing the key before Fill lets the schema from the database be applied without an
             ' existing key interfering. The key set afterwards then decides how lookups work.
-            AccountTable.PrimaryKey = Nothing
-            With AccountCommand
+            AccessControlTable.PrimaryKey = Nothing
+            With AccessControlCommand
                 .Connection = FileConnection
                 .CommandText = "tblAccessControl"
                 .CommandType = CommandType.TableDirect
             End With
-            With AccountAdapter
-                .SelectCommand = AccountCommand
+            With AccessControlAdapter
+                .SelectCommand = AccessControlCommand
             End With
-            AccountAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
-            AccountAdapter.Fill(AccountTable)
-            ' After this, AccountTable.Rows.Find takes three values in the order ACTYP, ACNAME,
+            AccessControlAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+            AccessControlAdapter.Fill(AccessControlTable)
+            ' After this, AccessControlTable.Rows.Find takes three values in the order ACTYP, ACNAME,
             ' ACOBJEKT, whatever key the provider reported. Adding a row that repeats all three
             ' throws a ConstraintException.
-            AccountTable.PrimaryKey = New DataColumn() { _
-            AccountTable.Columns("ACTYP"), _
-            AccountTable.Columns("ACNAME"), _
-            AccountTable.Columns("ACOBJEKT")}
+            AccessControlTable.PrimaryKey = New DataColumn() { _
+            AccessControlTable.Columns("ACTYP"), _
+            AccessControlTable.Columns("ACNAME"), _
+            AccessControlTable.Columns("ACOBJEKT")}
 
             tAC_OPEN = True
             Exit Function

@@ -14,7 +14,7 @@ Partial Public Class Database
     ' Declare DataTable
 
     ' Declare DataRows
-    Public AccountRow As DataRow
+    Public AccessControlRow As DataRow
 
     ' Declare und Init Command für SQL (XML-Files)
 
@@ -30,9 +30,9 @@ Partial Public Class Database
     Public tACOFF As Boolean
     Public tACAEN As Boolean
     Public tACLOE As Boolean
-    Public AccountNew As Boolean
+    Public AccessControlNew As Boolean
     Public tACTEIL As Boolean
-    Public AccountPrinted As Boolean
+    Public AccessControlPrint As Boolean
     Public tACEXP As Boolean
 
 #End Region
@@ -147,28 +147,28 @@ Partial Public Class Database
     Public Function tAC_FIND() As Boolean
         Try
             '  Datenrow finden
-            AccountRow = AccountTable.Rows.Find(New Object() {2, strPcUSER, lngPcOBJNR})
+            AccessControlRow = AccessControlTable.Rows.Find(New Object() {2, strPcUSER, lngPcOBJNR})
 
             'Wenn Datensatz gefunden wurde dann
-            If Not AccountRow Is Nothing Then
-                tACTYP = CByte(AccountRow.Item("ACTYP"))
-                tACNAME = CStr(AccountRow.Item("ACNAME"))
-                tACOBJ = CInt(AccountRow.Item("ACOBJEKT"))
-                tACOFF = CBool(AccountRow.Item("ACOFF"))
-                tACAEN = CBool(AccountRow.Item("ACAEN"))
-                tACLOE = CBool(AccountRow.Item("ACLOE"))
-                AccountNew = CBool(AccountRow.Item("ACNEU"))
-                tACTEIL = CBool(AccountRow.Item("ACTEIL"))
-                AccountPrinted = CBool(AccountRow.Item("ACDRU"))
-                tACEXP = CBool(AccountRow.Item("ACEXP"))
+            If Not AccessControlRow Is Nothing Then
+                tACTYP = CByte(AccessControlRow.Item("ACTYP"))
+                tACNAME = CStr(AccessControlRow.Item("ACNAME"))
+                tACOBJ = CInt(AccessControlRow.Item("ACOBJEKT"))
+                tACOFF = CBool(AccessControlRow.Item("ACOFF"))
+                tACAEN = CBool(AccessControlRow.Item("ACAEN"))
+                tACLOE = CBool(AccessControlRow.Item("ACLOE"))
+                AccessControlNew = CBool(AccessControlRow.Item("ACNEU"))
+                tACTEIL = CBool(AccessControlRow.Item("ACTEIL"))
+                AccessControlPrint = CBool(AccessControlRow.Item("ACDRU"))
+                tACEXP = CBool(AccessControlRow.Item("ACEXP"))
             Else
                 'Kein Komplett-Zugriff vorhanden
                 tACOFF = True
                 tACAEN = True
                 tACLOE = True
-                AccountNew = True
+                AccessControlNew = True
                 tACTEIL = True
-                AccountPrinted = True
+                AccessControlPrint = True
                 tACEXP = True
             End If
 
@@ -188,56 +188,56 @@ Partial Public Class Database
     '********************************************************************************************************
     Public Function tAC_READ() As Boolean
         Try
-            AccountTable.Clear()
+            AccessControlTable.Clear()
 
             '  tblAccessControl-Command initialisieren
-            With AccountCommand
+            With AccessControlCommand
                 .Connection = FileConnection
                 .CommandText = "tblAccessControl"
                 .CommandType = System.Data.CommandType.TableDirect
             End With
 
             '  tblAccessControl-DatenAdapter initialisieren
-            With AccountAdapter
-                .SelectCommand = AccountCommand
+            With AccessControlAdapter
+                .SelectCommand = AccessControlCommand
             End With
-            AccountAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+            AccessControlAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
 
             '  Datenrows initialisieren
-            AccountAdapter.Fill(AccountTable)
+            AccessControlAdapter.Fill(AccessControlTable)
             ' Primary Key dritt Part
-            AccountTable.PrimaryKey = New DataColumn() {AccountTable.Columns("ACTYP"), AccountTable.Columns("ACNAME"), AccountTable.Columns("ACOBJEKT")}
+            AccessControlTable.PrimaryKey = New DataColumn() {AccessControlTable.Columns("ACTYP"), AccessControlTable.Columns("ACNAME"), AccessControlTable.Columns("ACOBJEKT")}
 
             '  Datenrow finden
-            AccountRow = AccountTable.Rows.Find(New Object() {2, strPcUSER, lngPcOBJNR})
+            AccessControlRow = AccessControlTable.Rows.Find(New Object() {2, strPcUSER, lngPcOBJNR})
 
             'Wenn Datensatz gefunden wurde dann
-            If Not AccountRow Is Nothing Then
-                tACTYP = CByte(AccountRow.Item("ACTYP"))
-                tACNAME = CStr(AccountRow.Item("ACNAME"))
-                tACOBJ = CInt(AccountRow.Item("ACOBJEKT"))
-                tACOFF = CBool(AccountRow.Item("ACOFF"))
-                tACAEN = CBool(AccountRow.Item("ACAEN"))
-                tACLOE = CBool(AccountRow.Item("ACLOE"))
-                AccountNew = CBool(AccountRow.Item("ACNEU"))
-                tACTEIL = CBool(AccountRow.Item("ACTEIL"))
-                AccountPrinted = CBool(AccountRow.Item("ACDRU"))
-                tACEXP = CBool(AccountRow.Item("ACEXP"))
+            If Not AccessControlRow Is Nothing Then
+                tACTYP = CByte(AccessControlRow.Item("ACTYP"))
+                tACNAME = CStr(AccessControlRow.Item("ACNAME"))
+                tACOBJ = CInt(AccessControlRow.Item("ACOBJEKT"))
+                tACOFF = CBool(AccessControlRow.Item("ACOFF"))
+                tACAEN = CBool(AccessControlRow.Item("ACAEN"))
+                tACLOE = CBool(AccessControlRow.Item("ACLOE"))
+                AccessControlNew = CBool(AccessControlRow.Item("ACNEU"))
+                tACTEIL = CBool(AccessControlRow.Item("ACTEIL"))
+                AccessControlPrint = CBool(AccessControlRow.Item("ACDRU"))
+                tACEXP = CBool(AccessControlRow.Item("ACEXP"))
             Else
                 'Kein Komplett-Zugriff vorhanden, deshalb alles freigeben
                 tACOFF = True
                 tACAEN = True
                 tACLOE = True
-                AccountNew = True
+                AccessControlNew = True
                 tACTEIL = True
-                AccountPrinted = True
+                AccessControlPrint = True
                 tACEXP = True
             End If
 
-            AccountCommand.Dispose()
-            AccountAdapter.Dispose()
-            AccountTable.Clear()
-            AccountTable.Dispose()
+            AccessControlCommand.Dispose()
+            AccessControlAdapter.Dispose()
+            AccessControlTable.Clear()
+            AccessControlTable.Dispose()
 
             Return True
         Catch ex As Exception
@@ -256,15 +256,15 @@ Partial Public Class Database
     Public Function tAC_OPEN_SQL() As Boolean
 
         Try
-            AccountDetailTable.Clear()
+            AccessControlDetailTable.Clear()
 
             '  tblAccessControl-DatenAdapter initialisieren
-            With AccountDetailAdapter
-                .SelectCommand = AccountDetailCommand
+            With AccessControlDetailAdapter
+                .SelectCommand = AccessControlDetailCommand
             End With
 
             '  Datenrows initialisieren
-            AccountDetailAdapter.Fill(AccountDetailTable)
+            AccessControlDetailAdapter.Fill(AccessControlDetailTable)
 
             Return True
         Catch ex As Exception
@@ -282,8 +282,8 @@ Partial Public Class Database
     '********************************************************************************************************
     Public Function tAC_UPDATE() As Boolean
         Try
-            SharedCommandBuilder = New OleDbCommandBuilder(AccountAdapter)
-            AccountAdapter.Update(AccountTable)
+            SharedCommandBuilder = New OleDbCommandBuilder(AccessControlAdapter)
+            AccessControlAdapter.Update(AccessControlTable)
             Return True
         Catch ex As Exception
             strPcERRMES = "QTMEXC10/Error tblAccessControl_UPDATE: " & ex.Message & vbLf &
@@ -303,10 +303,10 @@ Partial Public Class Database
 
         Try
             '  Schließt alle Zugriffe 
-            AccountCommand.Dispose()
-            AccountAdapter.Dispose()
-            AccountTable.Clear()
-            AccountTable.Dispose()
+            AccessControlCommand.Dispose()
+            AccessControlAdapter.Dispose()
+            AccessControlTable.Clear()
+            AccessControlTable.Dispose()
 
             Return True
         Catch ex As Exception

@@ -121,12 +121,12 @@ Partial Public Class Database
     Private AbsenceDetailCommand As New OleDbCommand
     Private AbsenceDetailAdapter As New OleDbDataAdapter
     Private AbsenceDetailTable As New DataTable
-    Private AccountCommand As New OleDbCommand
-    Private AccountAdapter As New OleDbDataAdapter
-    Private AccountTable As New DataTable
-    Private AccountDetailCommand As New OleDbCommand
-    Private AccountDetailAdapter As New OleDbDataAdapter
-    Private AccountDetailTable As New DataTable
+    Private AccessControlCommand As New OleDbCommand
+    Private AccessControlAdapter As New OleDbDataAdapter
+    Private AccessControlTable As New DataTable
+    Private AccessControlDetailCommand As New OleDbCommand
+    Private AccessControlDetailAdapter As New OleDbDataAdapter
+    Private AccessControlDetailTable As New DataTable
     '//////// tblAuftrag //////////////////////////
     Private OrderCommand As New OleDbCommand
     Private OrderAdapter As New OleDbDataAdapter
