@@ -42,7 +42,7 @@ Partial Public Class Database
     Public tLDLAND As String            'Länderkürzel
     Public CountryCode As String        'Kurzbez.
     ''' <summary>
-    ''' CountrySequence is Long, while CalendarWeekSequence further down is Integer. Moving a
+    ''' CountrySequence is Long, while PasswordSequence further down is Integer. Moving a
     ''' sequence value between the two is a narrowing conversion.
     ''' </summary>
     Public CountrySequence As Long      'LfdNr.
@@ -558,7 +558,7 @@ Partial Public Class Database
     '****************************************************************************
     '*  KWF-Daten (Kostenwerte-Felder)                               *
     '****************************************************************************
-    Public CalendarWeekDetailRow As DataRow
+    Public PasswordDetailRow As DataRow
 
     '** Tabellenfelder **
 

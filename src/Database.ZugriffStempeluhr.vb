@@ -45,7 +45,7 @@ Partial Public Class Database
     ' Declare DataTable
 
     ' Declare DataRows
-    Public CalendarWeekRow As DataRow
+    Public PasswordRow As DataRow
 
     ' Declare und Init Command für SQL (XML-Files)
 
@@ -55,10 +55,10 @@ Partial Public Class Database
 
     ' Declare DataTable-Felder
     ' tblKennwort
-    Public CalendarWeekSequence As Int32
+    Public PasswordSequence As Int32
     Public tKWNAME As String
-    Public CalendarWeekCode As String
-    Public CalendarWeekClientNumber As String
+    Public PasswordCode As String
+    Public PasswordClientNumber As String
     Public tKWSTORT As String
 #End Region
 
@@ -388,23 +388,23 @@ Partial Public Class Database
     Public Function tKW_OPEN() As Boolean
 
         Try
-            CalendarWeekTable.Clear()
+            PasswordTable.Clear()
 
             '  tblKennwort-Command initialisieren
-            With CalendarWeekCommand
+            With PasswordCommand
                 .Connection = FileConnection
                 .CommandText = "tblKennwort"
                 .CommandType = System.Data.CommandType.TableDirect
             End With
 
             '  tblKennwort-DatenAdapter initialisieren
-            With CalendarWeekAdapter
-                .SelectCommand = CalendarWeekCommand
+            With PasswordAdapter
+                .SelectCommand = PasswordCommand
             End With
-            CalendarWeekAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+            PasswordAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
 
             '  Datenrows initialisieren
-            CalendarWeekAdapter.Fill(CalendarWeekTable)
+            PasswordAdapter.Fill(PasswordTable)
 
             Return True
         Catch ex As Exception
@@ -422,16 +422,16 @@ Partial Public Class Database
     '* CALLED FROM  :   clsKW.kwPRO_change, clsKW.kwPRO_WKA_DA
     '********************************************************************************************************
     Public Function tKW_OPEN_SQL() As Boolean
-        CalendarWeekDetailTable.Clear()
-        CalendarWeekDetailCommand = CRECOMM(strPcSQL)
+        PasswordDetailTable.Clear()
+        PasswordDetailCommand = CRECOMM(strPcSQL)
         Try
             '  tblKennwort-DatenAdapter initialisieren
-            With CalendarWeekDetailAdapter
-                .SelectCommand = CalendarWeekDetailCommand
+            With PasswordDetailAdapter
+                .SelectCommand = PasswordDetailCommand
             End With
 
             '  Datenrows initialisieren
-            CalendarWeekDetailAdapter.Fill(CalendarWeekDetailTable)
+            PasswordDetailAdapter.Fill(PasswordDetailTable)
 
             Return True
         Catch ex As Exception
@@ -448,8 +448,8 @@ Partial Public Class Database
     '********************************************************************************************************
     Public Function tKW_UPDATE() As Boolean
         Try
-            SharedCommandBuilder = New OleDbCommandBuilder(CalendarWeekAdapter)
-            CalendarWeekAdapter.Update(CalendarWeekTable)
+            SharedCommandBuilder = New OleDbCommandBuilder(PasswordAdapter)
+            PasswordAdapter.Update(PasswordTable)
             Return True
         Catch ex As Exception
             strPcERRMES = "QTMEXC10/Error tblKennwort_UPDATE: " & ex.Message & vbLf &
@@ -469,20 +469,20 @@ Partial Public Class Database
         Try
 
             '  Datenrow finden
-            CalendarWeekRow = CalendarWeekTable.Rows.Find(New Object() {CStr(tKWNAME)})
+            PasswordRow = PasswordTable.Rows.Find(New Object() {CStr(tKWNAME)})
 
             'Wenn Datensatz gefunden wurde dann
-            If Not CalendarWeekRow Is Nothing Then
-                CalendarWeekSequence = CInt(CalendarWeekRow.Item("KWLFDNR"))
-                tKWNAME = CalendarWeekRow.Item("KWNAME").ToString
-                CalendarWeekCode = CalendarWeekRow.Item("KWKENN").ToString
-                CalendarWeekClientNumber = CalendarWeekRow.Item("KWMANR").ToString
-                tKWSTORT = CalendarWeekRow.Item("KWSTORT").ToString
+            If Not PasswordRow Is Nothing Then
+                PasswordSequence = CInt(PasswordRow.Item("KWLFDNR"))
+                tKWNAME = PasswordRow.Item("KWNAME").ToString
+                PasswordCode = PasswordRow.Item("KWKENN").ToString
+                PasswordClientNumber = PasswordRow.Item("KWMANR").ToString
+                tKWSTORT = PasswordRow.Item("KWSTORT").ToString
             Else
-                CalendarWeekSequence = 0
+                PasswordSequence = 0
                 tKWNAME = ""
-                CalendarWeekCode = ""
-                CalendarWeekClientNumber = ""
+                PasswordCode = ""
+                PasswordClientNumber = ""
                 tKWSTORT = ""
             End If
 
@@ -505,10 +505,10 @@ Partial Public Class Database
 
         Try
             '  Schließt alle Zugriffe 
-            CalendarWeekCommand.Dispose()
-            CalendarWeekAdapter.Dispose()
-            CalendarWeekTable.Clear()
-            CalendarWeekTable.Dispose()
+            PasswordCommand.Dispose()
+            PasswordAdapter.Dispose()
+            PasswordTable.Clear()
+            PasswordTable.Dispose()
 
             Return True
         Catch ex As Exception

@@ -172,12 +172,12 @@ Partial Public Class Database
     Private HolidayDetailCommand As New OleDbCommand
     Private HolidayDetailAdapter As New OleDbDataAdapter
     Private HolidayDetailTable As New DataTable
-    Private CalendarWeekCommand As New OleDbCommand
-    Private CalendarWeekAdapter As New OleDbDataAdapter
-    Private CalendarWeekTable As New DataTable
-    Private CalendarWeekDetailCommand As New OleDbCommand
-    Private CalendarWeekDetailAdapter As New OleDbDataAdapter
-    Private CalendarWeekDetailTable As New DataTable
+    Private PasswordCommand As New OleDbCommand
+    Private PasswordAdapter As New OleDbDataAdapter
+    Private PasswordTable As New DataTable
+    Private PasswordDetailCommand As New OleDbCommand
+    Private PasswordDetailAdapter As New OleDbDataAdapter
+    Private PasswordDetailTable As New DataTable
     Private CostCenterCommand As New OleDbCommand
     Private CostCenterAdapter As New OleDbDataAdapter
     Private CostCenterTable As New DataTable
