@@ -85,7 +85,7 @@ Partial Public Class Database
     ' Declare DataTable
 
     ' Declare DataRows
-    Public SpecialOrderRow As DataRow
+    Public LocationRow As DataRow
 
     ' Declare DataTable-Felder
     ' tblStandort
@@ -534,20 +534,20 @@ Partial Public Class Database
         Try
 
             '  tblStandort-Command initialisieren
-            With SpecialOrderCommand
+            With LocationCommand
                 .Connection = FileConnection
                 .CommandText = "tblStandort"
                 .CommandType = System.Data.CommandType.TableDirect
             End With
 
             '  tblStandort-DatenAdapter initialisieren
-            With SpecialOrderAdapter
-                .SelectCommand = SpecialOrderCommand
+            With LocationAdapter
+                .SelectCommand = LocationCommand
             End With
-            SpecialOrderAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+            LocationAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
 
             '  Datenrows initialisieren
-            SpecialOrderAdapter.Fill(SpecialOrderTable)
+            LocationAdapter.Fill(LocationTable)
 
             Return True
         Catch ex As Exception
@@ -568,10 +568,10 @@ Partial Public Class Database
 
         Try
             '  Schließt alle Zugriffe 
-            SpecialOrderCommand.Dispose()
-            SpecialOrderAdapter.Dispose()
-            SpecialOrderTable.Clear()
-            SpecialOrderTable.Dispose()
+            LocationCommand.Dispose()
+            LocationAdapter.Dispose()
+            LocationTable.Clear()
+            LocationTable.Dispose()
 
             Return True
         Catch ex As Exception
@@ -589,8 +589,8 @@ Partial Public Class Database
     '********************************************************************************************************
     Public Function tSO_UPDATE() As Boolean
         Try
-            SharedCommandBuilder = New OleDbCommandBuilder(SpecialOrderAdapter)
-            SpecialOrderAdapter.Update(SpecialOrderTable)
+            SharedCommandBuilder = New OleDbCommandBuilder(LocationAdapter)
+            LocationAdapter.Update(LocationTable)
             Return True
         Catch ex As Exception
             strPcERRMES = "QTMEXC10/Error tblStandort_UPDATE: " & ex.Message & vbLf &
@@ -611,17 +611,17 @@ Partial Public Class Database
             tSOBEZ = ""
             tSOBULA = ""
             '  Datenrow finden
-            SpecialOrderRow = SpecialOrderTable.Rows.Find(CStr(tSONR))
+            LocationRow = LocationTable.Rows.Find(CStr(tSONR))
 
             'Wenn Datensatz gefunden wurde dann
-            If Not SpecialOrderRow Is Nothing Then
-                If Not SpecialOrderRow.Item("SOBEZ") Is DBNull.Value Then
-                    tSOBEZ = CStr(SpecialOrderRow.Item("SOBEZ"))
+            If Not LocationRow Is Nothing Then
+                If Not LocationRow.Item("SOBEZ") Is DBNull.Value Then
+                    tSOBEZ = CStr(LocationRow.Item("SOBEZ"))
                 Else
                     tSOBEZ = "F E H L T"
                 End If
-                If Not SpecialOrderRow.Item("SOBULA") Is DBNull.Value Then
-                    tSOBULA = CStr(SpecialOrderRow.Item("SOBULA"))
+                If Not LocationRow.Item("SOBULA") Is DBNull.Value Then
+                    tSOBULA = CStr(LocationRow.Item("SOBULA"))
                 Else
                     tSOBULA = "XX"
                 End If

@@ -217,9 +217,9 @@ Partial Public Class Database
     Private ProjectCommand As New OleDbCommand
     Private ProjectAdapter As New OleDbDataAdapter
     Public ProjectTable As New DataTable
-    Private SpecialOrderCommand As New OleDbCommand
-    Private SpecialOrderAdapter As New OleDbDataAdapter
-    Private SpecialOrderTable As New DataTable
+    Private LocationCommand As New OleDbCommand
+    Private LocationAdapter As New OleDbDataAdapter
+    Private LocationTable As New DataTable
     Private SuspensionCommand As New OleDbCommand
     Private SuspensionAdapter As New OleDbDataAdapter
     Private SuspensionTable As New DataTable
