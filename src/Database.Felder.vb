@@ -786,7 +786,7 @@ Partial Public Class Database
     '****************************************************************************
     '*  SUF-Daten (Sonderzuschlag-Felder)
     '****************************************************************************
-    Public SuspensionDetailRow As DataRow
+    Public TimeClockDetailRow As DataRow
 
     '** Tabellenfelder **
 

@@ -102,7 +102,7 @@ Partial Public Class Database
     ' Declare DataTable
 
     ' Declare DataRows
-    Public SuspensionRow As DataRow
+    Public TimeClockRow As DataRow
 
     ' Declare und Init Command für SQL (XML-Files)
 
@@ -650,20 +650,20 @@ Partial Public Class Database
         Try
 
             '  tblStempeluhr-Command initialisieren
-            With SuspensionCommand
+            With TimeClockCommand
                 .Connection = FileConnection
                 .CommandText = "tblStempeluhr"
                 .CommandType = System.Data.CommandType.TableDirect
             End With
 
             '  tblStempeluhr-DatenAdapter initialisieren
-            With SuspensionAdapter
-                .SelectCommand = SuspensionCommand
+            With TimeClockAdapter
+                .SelectCommand = TimeClockCommand
             End With
-            SuspensionAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+            TimeClockAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
 
             '  Datenrows initialisieren
-            SuspensionAdapter.Fill(SuspensionTable)
+            TimeClockAdapter.Fill(TimeClockTable)
 
             Return True
         Catch ex As Exception
@@ -681,17 +681,17 @@ Partial Public Class Database
     '********************************************************************************************************
     Public Function tSU_OPEN_SQL() As Boolean
 
-        SuspensionDetailCommand = CRECOMM(strPcSQL, strPcMANR, strPcSTORT)
-        SuspensionDetailTable.Clear()
+        TimeClockDetailCommand = CRECOMM(strPcSQL, strPcMANR, strPcSTORT)
+        TimeClockDetailTable.Clear()
 
         Try
             '  tblStempeluhr-DatenAdapter initialisieren
-            With SuspensionDetailAdapter
-                .SelectCommand = SuspensionDetailCommand
+            With TimeClockDetailAdapter
+                .SelectCommand = TimeClockDetailCommand
             End With
 
             '  Datenrows initialisieren
-            SuspensionDetailAdapter.Fill(SuspensionDetailTable)
+            TimeClockDetailAdapter.Fill(TimeClockDetailTable)
 
             Return True
         Catch ex As Exception
@@ -710,23 +710,23 @@ Partial Public Class Database
 
         Try
             '  Datenrow finden
-            SuspensionRow = SuspensionTable.Rows.Find(New Object() {CStr(tSUNR)})
+            TimeClockRow = TimeClockTable.Rows.Find(New Object() {CStr(tSUNR)})
 
             'Wenn Datensatz gefunden wurde dann
-            If Not SuspensionRow Is Nothing Then
-                tSUMANR = SuspensionRow.Item("SUMANR").ToString
-                tSUSTORT = SuspensionRow.Item("SUSTORT").ToString
-                If Not SuspensionRow.Item("SUBEZ") Is DBNull.Value Then
-                    tSUBEZ = CStr(SuspensionRow.Item("SUBEZ"))
+            If Not TimeClockRow Is Nothing Then
+                tSUMANR = TimeClockRow.Item("SUMANR").ToString
+                tSUSTORT = TimeClockRow.Item("SUSTORT").ToString
+                If Not TimeClockRow.Item("SUBEZ") Is DBNull.Value Then
+                    tSUBEZ = CStr(TimeClockRow.Item("SUBEZ"))
                 Else
                     tSUBEZ = "F E H L T"
                 End If
-                If Not SuspensionRow.Item("SUTRANSDAT") Is DBNull.Value Then
-                    tSUTRANSDAT = CDate(SuspensionRow.Item("SUTRANSDAT"))
+                If Not TimeClockRow.Item("SUTRANSDAT") Is DBNull.Value Then
+                    tSUTRANSDAT = CDate(TimeClockRow.Item("SUTRANSDAT"))
                 Else
                     tSUTRANSDAT = Nothing
                 End If
-                If CBool(SuspensionRow.Item("SUDEAKTIV")) = True Then
+                If CBool(TimeClockRow.Item("SUDEAKTIV")) = True Then
                     tSUDEAKTIV = True
                 Else
                     tSUDEAKTIV = False
@@ -756,8 +756,8 @@ Partial Public Class Database
     '********************************************************************************************************
     Public Function tSU_UPDATE() As Boolean
         Try
-            SharedCommandBuilder = New OleDbCommandBuilder(SuspensionAdapter)
-            SuspensionAdapter.Update(SuspensionTable)
+            SharedCommandBuilder = New OleDbCommandBuilder(TimeClockAdapter)
+            TimeClockAdapter.Update(TimeClockTable)
             Return True
         Catch ex As Exception
             strPcERRMES = "QTMEXC10/Error tblStempeluhr_UPDATE: " & ex.Message & vbLf &
@@ -777,10 +777,10 @@ Partial Public Class Database
 
         Try
             '  Schließt alle Zugriffe 
-            SuspensionCommand.Dispose()
-            SuspensionAdapter.Dispose()
-            SuspensionTable.Clear()
-            SuspensionTable.Dispose()
+            TimeClockCommand.Dispose()
+            TimeClockAdapter.Dispose()
+            TimeClockTable.Clear()
+            TimeClockTable.Dispose()
 
             Return True
         Catch ex As Exception

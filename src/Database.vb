@@ -220,12 +220,12 @@ Partial Public Class Database
     Private LocationCommand As New OleDbCommand
     Private LocationAdapter As New OleDbDataAdapter
     Private LocationTable As New DataTable
-    Private SuspensionCommand As New OleDbCommand
-    Private SuspensionAdapter As New OleDbDataAdapter
-    Private SuspensionTable As New DataTable
-    Private SuspensionDetailCommand As New OleDbCommand
-    Private SuspensionDetailAdapter As New OleDbDataAdapter
-    Private SuspensionDetailTable As New DataTable
+    Private TimeClockCommand As New OleDbCommand
+    Private TimeClockAdapter As New OleDbDataAdapter
+    Private TimeClockTable As New DataTable
+    Private TimeClockDetailCommand As New OleDbCommand
+    Private TimeClockDetailAdapter As New OleDbDataAdapter
+    Private TimeClockDetailTable As New DataTable
     Private LeaveEntitlementCommand As New OleDbCommand
     Private LeaveEntitlementAdapter As New OleDbDataAdapter
     Public LeaveEntitlementTable As New DataTable
