@@ -8,39 +8,39 @@ Partial Public Class Database
 #Region "Urlaubsantrag"
 
     ''' <summary>
-    ''' Looks up one leave request by LeaveEntitlementSequence, the single-column primary key of
-    ''' LeaveEntitlementTable. The table must already be filled with its key schema, or Rows.Find
+    ''' Looks up one leave request by LeaveRequestSequence, the single-column primary key of
+    ''' LeaveRequestTable. The table must already be filled with its key schema, or Rows.Find
     ''' throws and the method reports the error and returns False. On a hit every column is copied
     ''' into the shared fields for the caller to read. A True result only means no exception
-    ''' occurred: a miss is signalled by resetting LeaveEntitlementSequence, and the other fields
+    ''' occurred: a miss is signalled by resetting LeaveRequestSequence, and the other fields
     ''' keep the values they had before.
     ''' </summary>
     Public Function tUA_FIND() As Boolean
         Try
-            LeaveEntitlementRow = LeaveEntitlementTable.Rows.Find(New Object() {LeaveEntitlementSequence})
+            LeaveRequestRow = LeaveRequestTable.Rows.Find(New Object() {LeaveRequestSequence})
 
-            If Not LeaveEntitlementRow Is Nothing Then
-                tUAMANR = LeaveEntitlementRow("UAMANR").ToString
-                tUASTORT = LeaveEntitlementRow("UASTORT").ToString
-                LeaveEntitlementPersonNumber = LeaveEntitlementRow("UAPNNR").ToString
+            If Not LeaveRequestRow Is Nothing Then
+                tUAMANR = LeaveRequestRow("UAMANR").ToString
+                tUASTORT = LeaveRequestRow("UASTORT").ToString
+                LeaveRequestPersonNumber = LeaveRequestRow("UAPNNR").ToString
                 ' Datumsfelder als yyyyMMdd, leere als 0. CByte throws on a NULL cell or a value
                 ' outside 0 to 255; the fields assigned before it stay set while the method returns False.
-                tUAVONDAT = If(IsDBNull(LeaveEntitlementRow("UAVONDAT")), 0, CLng(Format(LeaveEntitlementRow("UAVONDAT"), "yyyyMMdd")))
-                tUAVONTYP = CByte(LeaveEntitlementRow("UAVONTYP"))
-                tUABISDAT = If(IsDBNull(LeaveEntitlementRow("UABISDAT")), 0, CLng(Format(LeaveEntitlementRow("UABISDAT"), "yyyyMMdd")))
-                tUABISTYP = CByte(LeaveEntitlementRow("UABISTYP"))
-                tUAURLTYP = CByte(LeaveEntitlementRow("UAURLTYP"))
-                tUASTATUS = CByte(LeaveEntitlementRow("UASTATUS"))
-                LeaveEntitlementCreatedDate = If(IsDBNull(LeaveEntitlementRow("UAERFDAT")), 0, CLng(Format(LeaveEntitlementRow("UAERFDAT"), "yyyyMMdd")))
-                tUABEARBDAT = If(IsDBNull(LeaveEntitlementRow("UABEARBDAT")), 0, CLng(Format(LeaveEntitlementRow("UABEARBDAT"), "yyyyMMdd")))
-                tUAGENDAT = If(IsDBNull(LeaveEntitlementRow("UAGENDAT")), 0, CLng(Format(LeaveEntitlementRow("UAGENDAT"), "yyyyMMdd")))
-                tUAABGELDAT = If(IsDBNull(LeaveEntitlementRow("UAABGELDAT")), 0, CLng(Format(LeaveEntitlementRow("UAABGELDAT"), "yyyyMMdd")))
-                tUALOESCH = If(IsDBNull(LeaveEntitlementRow("UALOESCH")), 0, CLng(Format(LeaveEntitlementRow("UALOESCH"), "yyyyMMdd")))
-                tUABEMERK = LeaveEntitlementRow("UABEMERK").ToString
+                tUAVONDAT = If(IsDBNull(LeaveRequestRow("UAVONDAT")), 0, CLng(Format(LeaveRequestRow("UAVONDAT"), "yyyyMMdd")))
+                tUAVONTYP = CByte(LeaveRequestRow("UAVONTYP"))
+                tUABISDAT = If(IsDBNull(LeaveRequestRow("UABISDAT")), 0, CLng(Format(LeaveRequestRow("UABISDAT"), "yyyyMMdd")))
+                tUABISTYP = CByte(LeaveRequestRow("UABISTYP"))
+                tUAURLTYP = CByte(LeaveRequestRow("UAURLTYP"))
+                tUASTATUS = CByte(LeaveRequestRow("UASTATUS"))
+                LeaveRequestCreatedDate = If(IsDBNull(LeaveRequestRow("UAERFDAT")), 0, CLng(Format(LeaveRequestRow("UAERFDAT"), "yyyyMMdd")))
+                tUABEARBDAT = If(IsDBNull(LeaveRequestRow("UABEARBDAT")), 0, CLng(Format(LeaveRequestRow("UABEARBDAT"), "yyyyMMdd")))
+                tUAGENDAT = If(IsDBNull(LeaveRequestRow("UAGENDAT")), 0, CLng(Format(LeaveRequestRow("UAGENDAT"), "yyyyMMdd")))
+                tUAABGELDAT = If(IsDBNull(LeaveRequestRow("UAABGELDAT")), 0, CLng(Format(LeaveRequestRow("UAABGELDAT"), "yyyyMMdd")))
+                tUALOESCH = If(IsDBNull(LeaveRequestRow("UALOESCH")), 0, CLng(Format(LeaveRequestRow("UALOESCH"), "yyyyMMdd")))
+                tUABEMERK = LeaveRequestRow("UABEMERK").ToString
             Else
                 ' Callers can test the sequence for 0 afterwards to tell a missing row from a
                 ' found one.
-                LeaveEntitlementSequence = 0
+                LeaveRequestSequence = 0
             End If
 
             Return True
@@ -59,7 +59,7 @@ Partial Public Class Database
     End Function
 
     ''' <summary>
-    ''' Writes all pending inserts, edits and deletes of LeaveEntitlementTable back to the database.
+    ''' Writes all pending inserts, edits and deletes of LeaveRequestTable back to the database.
     ''' Update works row by row using each row's RowState and accepts each row it writes. If one row
     ''' fails, the exception stops the loop: rows already written stay written and the rest stay
     ''' pending, so a later call retries only those.
@@ -71,9 +71,9 @@ Partial Public Class Database
             ' The builder generates the INSERT, UPDATE and DELETE statements from the adapter's
             ' select command when Update runs, and those statements need the key column in the
             ' selected data. The shared field then refers to this adapter's builder.
-            SharedCommandBuilder = New OleDbCommandBuilder(Me.LeaveEntitlementAdapter)
+            SharedCommandBuilder = New OleDbCommandBuilder(Me.LeaveRequestAdapter)
             '3. Update - the adapter writes the DataTable back to the table
-            Me.LeaveEntitlementAdapter.Update(Me.LeaveEntitlementTable)
+            Me.LeaveRequestAdapter.Update(Me.LeaveRequestTable)
 
             Return True
         Catch Excep As Exception
@@ -91,10 +91,10 @@ Partial Public Class Database
     ''' </summary>
     Public Function tUA_CLOSE() As Boolean
         Try
-            LeaveEntitlementCommand.Dispose()
-            LeaveEntitlementAdapter.Dispose()
-            LeaveEntitlementTable.Clear()
-            LeaveEntitlementTable.Dispose()
+            LeaveRequestCommand.Dispose()
+            LeaveRequestAdapter.Dispose()
+            LeaveRequestTable.Clear()
+            LeaveRequestTable.Dispose()
 
             Return True
         Catch Excep As Exception
@@ -107,14 +107,14 @@ Partial Public Class Database
 
     ''' <summary>
     ''' Same teardown for the leave-request detail command, adapter and table. It leaves
-    ''' LeaveEntitlementTable untouched, so the two sets can be closed independently.
+    ''' LeaveRequestTable untouched, so the two sets can be closed independently.
     ''' </summary>
     Public Function tUA_CLOSE_SQL() As Boolean
         Try
-            LeaveEntitlementDetailCommand.Dispose()
-            LeaveEntitlementDetailAdapter.Dispose()
-            LeaveEntitlementDetailTable.Clear()
-            LeaveEntitlementDetailTable.Dispose()
+            LeaveRequestDetailCommand.Dispose()
+            LeaveRequestDetailAdapter.Dispose()
+            LeaveRequestDetailTable.Clear()
+            LeaveRequestDetailTable.Dispose()
 
             Return True
         Catch Excep As Exception

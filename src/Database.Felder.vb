@@ -793,18 +793,18 @@ Partial Public Class Database
     '****************************************************************************
     '*  UA-Daten (Urlaubsanträge)
     '****************************************************************************
-    Public LeaveEntitlementRow As DataRow
+    Public LeaveRequestRow As DataRow
 
     '****************************************************************************
     '*  UAF-Daten (Urlaubsanträge-Felder)
     '****************************************************************************
-    Public LeaveEntitlementDetailRow As DataRow
+    Public LeaveRequestDetailRow As DataRow
 
     '** Tabellenfelder **
-    Public LeaveEntitlementSequence As Long      'LfdNr.
+    Public LeaveRequestSequence As Long      'LfdNr.
     Public tUAMANR As String      'Mandant
     Public tUASTORT As String      'Standort
-    Public LeaveEntitlementPersonNumber As String      'Personalnummer
+    Public LeaveRequestPersonNumber As String      'Personalnummer
     ''' <summary>
     ''' The from and to dates are Long, and their types, tUAURLTYP and tUASTATUS, are Byte. Those
     ''' accept only 0 to 255, and any larger value throws OverflowException on assignment.
@@ -815,7 +815,7 @@ Partial Public Class Database
     Public tUABISTYP As Byte      'Bis-Typ
     Public tUAURLTYP As Byte      'Urlaubs-Typ
     Public tUASTATUS As Byte      'Status
-    Public LeaveEntitlementCreatedDate As Long      'Erfassungsdatum
+    Public LeaveRequestCreatedDate As Long      'Erfassungsdatum
     Public tUABEARBDAT As Long      'Bearbeitungsdatum
     Public tUAGENDAT As Long      'Genehmigungsdatum
     Public tUAABGELDAT As Long      'Abgelehnt-Datum

@@ -804,20 +804,20 @@ Partial Public Class Database
         Try
 
             '  tblUrlaubsantrag-Command initialisieren
-            With LeaveEntitlementCommand
+            With LeaveRequestCommand
                 .Connection = FileConnection
                 .CommandText = "tblUrlaubsantrag"
                 .CommandType = System.Data.CommandType.TableDirect
             End With
 
             '  tblUrlaubsantrag-DatenAdapter initialisieren
-            With LeaveEntitlementAdapter
-                .SelectCommand = LeaveEntitlementCommand
+            With LeaveRequestAdapter
+                .SelectCommand = LeaveRequestCommand
             End With
-            LeaveEntitlementAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+            LeaveRequestAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
 
             '  Datenrows initialisieren
-            LeaveEntitlementAdapter.Fill(LeaveEntitlementTable)
+            LeaveRequestAdapter.Fill(LeaveRequestTable)
 
             Return True
         Catch ex As Exception
@@ -835,16 +835,16 @@ Partial Public Class Database
     '********************************************************************************************************
     Public Function tUA_OPEN_SQL() As Boolean
 
-        LeaveEntitlementDetailTable.Clear()
+        LeaveRequestDetailTable.Clear()
 
         Try
             '  tblUrlaubsantrag-DatenAdapter initialisieren
-            With LeaveEntitlementDetailAdapter
-                .SelectCommand = LeaveEntitlementDetailCommand
+            With LeaveRequestDetailAdapter
+                .SelectCommand = LeaveRequestDetailCommand
             End With
 
             '  Datenrows initialisieren
-            LeaveEntitlementDetailAdapter.Fill(LeaveEntitlementDetailTable)
+            LeaveRequestDetailAdapter.Fill(LeaveRequestDetailTable)
 
             Return True
         Catch ex As Exception

@@ -226,12 +226,12 @@ Partial Public Class Database
     Private TimeClockDetailCommand As New OleDbCommand
     Private TimeClockDetailAdapter As New OleDbDataAdapter
     Private TimeClockDetailTable As New DataTable
-    Private LeaveEntitlementCommand As New OleDbCommand
-    Private LeaveEntitlementAdapter As New OleDbDataAdapter
-    Public LeaveEntitlementTable As New DataTable
-    Public LeaveEntitlementDetailCommand As New OleDbCommand
-    Private LeaveEntitlementDetailAdapter As New OleDbDataAdapter
-    Public LeaveEntitlementDetailTable As New DataTable
+    Private LeaveRequestCommand As New OleDbCommand
+    Private LeaveRequestAdapter As New OleDbDataAdapter
+    Public LeaveRequestTable As New DataTable
+    Public LeaveRequestDetailCommand As New OleDbCommand
+    Private LeaveRequestDetailAdapter As New OleDbDataAdapter
+    Public LeaveRequestDetailTable As New DataTable
     Private TimeModelCommand As New OleDbCommand
     Private TimeModelAdapter As New OleDbDataAdapter
     Private TimeModelTable As New DataTable

@@ -1212,15 +1212,15 @@ Public Class frmMAIN
                             strPcSQL = strPcSQL & "((tblUrlaubsantrag.UASTATUS)=?)) "
                             strPcSQL = strPcSQL & "ORDER BY tblUrlaubsantrag.UAPNNR, tblUrlaubsantrag.UASTATUS;"
                             strBUG = "AUS-151"
-                            .LeaveEntitlementDetailCommand = .CRECOMM(strPcSQL, strPcMANR, strPcSTORT, 9, strPcMANR, strPcSTORT, 65, 9)
+                            .LeaveRequestDetailCommand = .CRECOMM(strPcSQL, strPcMANR, strPcSTORT, 9, strPcMANR, strPcSTORT, 65, 9)
                             If .tUA_OPEN_SQL = True Then
                                 strBUG = "AUS-152"
                                 strFILADR = ""
                                 intZAHL = 0
                                 strBUG = "AUS-153"
-                                For Each rowUAF As DataRow In .LeaveEntitlementDetailTable.Rows
-                                    .LeaveEntitlementDetailRow = rowUAF
-                                    If (strFILADR <> .LeaveEntitlementDetailRow("SUNR").ToString) Then
+                                For Each rowUAF As DataRow In .LeaveRequestDetailTable.Rows
+                                    .LeaveRequestDetailRow = rowUAF
+                                    If (strFILADR <> .LeaveRequestDetailRow("SUNR").ToString) Then
                                         strBUG = "AUS-154"
                                         Select Case intZAHL
                                             Case Is = 1
@@ -1247,8 +1247,8 @@ Public Class frmMAIN
 
                                         End Select
                                         strBUG = "AUS-161"
-                                        intZAHL = CInt(.LeaveEntitlementDetailRow("SUTRANSTYP"))
-                                        strFILADR = .LeaveEntitlementDetailRow("SUNR").ToString
+                                        intZAHL = CInt(.LeaveRequestDetailRow("SUTRANSTYP"))
+                                        strFILADR = .LeaveRequestDetailRow("SUNR").ToString
                                         strFILAUFTMP = strFILADR & "_" & Microsoft.VisualBasic.Format(Microsoft.VisualBasic.Today(), "yyMMdd") & ".UAS"
                                         strFILNADTMP = System.IO.Path.Combine(strDIREXP, strFILAUFTMP)
                                     End If
@@ -1257,40 +1257,40 @@ Public Class frmMAIN
                                     objWRITER = New System.IO.StreamWriter(strFILNADTMP, True, System.Text.Encoding.Default)
                                     objWRITER.AutoFlush = True
                                     strBUG = "AUS-162"
-                                    strPcINH = .LeaveEntitlementDetailRow("UAPNNR").ToString & "|"
-                                    strPcINH = strPcINH & (.LeaveEntitlementDetailRow("UASTATUS").ToString) & "|"
-                                    strPcINH = strPcINH & Format(.LeaveEntitlementDetailRow("UAVONDAT"), "dd.MM.yyyy") & "|"
-                                    strPcINH = strPcINH & (.LeaveEntitlementDetailRow("UAVONTYP").ToString) & "|"
-                                    strPcINH = strPcINH & Format(.LeaveEntitlementDetailRow("UABISDAT"), "dd.MM.yyyy") & "|"
-                                    strPcINH = strPcINH & (.LeaveEntitlementDetailRow("UABISTYP").ToString) & "|"
-                                    strPcINH = strPcINH & (.LeaveEntitlementDetailRow("UAURLTYP").ToString) & "|"
-                                    If .LeaveEntitlementDetailRow("UAERFDAT") IsNot System.DBNull.Value Then
-                                        strPcINH = strPcINH & Format(.LeaveEntitlementDetailRow("UAERFDAT"), "dd.MM.yyyy") & "|"
+                                    strPcINH = .LeaveRequestDetailRow("UAPNNR").ToString & "|"
+                                    strPcINH = strPcINH & (.LeaveRequestDetailRow("UASTATUS").ToString) & "|"
+                                    strPcINH = strPcINH & Format(.LeaveRequestDetailRow("UAVONDAT"), "dd.MM.yyyy") & "|"
+                                    strPcINH = strPcINH & (.LeaveRequestDetailRow("UAVONTYP").ToString) & "|"
+                                    strPcINH = strPcINH & Format(.LeaveRequestDetailRow("UABISDAT"), "dd.MM.yyyy") & "|"
+                                    strPcINH = strPcINH & (.LeaveRequestDetailRow("UABISTYP").ToString) & "|"
+                                    strPcINH = strPcINH & (.LeaveRequestDetailRow("UAURLTYP").ToString) & "|"
+                                    If .LeaveRequestDetailRow("UAERFDAT") IsNot System.DBNull.Value Then
+                                        strPcINH = strPcINH & Format(.LeaveRequestDetailRow("UAERFDAT"), "dd.MM.yyyy") & "|"
                                     Else
                                         strPcINH = strPcINH & "|"
                                     End If
-                                    If .LeaveEntitlementDetailRow("UABEARBDAT") IsNot System.DBNull.Value Then
-                                        strPcINH = strPcINH & Format(.LeaveEntitlementDetailRow("UABEARBDAT"), "dd.MM.yyyy") & "|"
+                                    If .LeaveRequestDetailRow("UABEARBDAT") IsNot System.DBNull.Value Then
+                                        strPcINH = strPcINH & Format(.LeaveRequestDetailRow("UABEARBDAT"), "dd.MM.yyyy") & "|"
                                     Else
                                         strPcINH = strPcINH & "|"
                                     End If
-                                    If .LeaveEntitlementDetailRow("UAGENDAT") IsNot System.DBNull.Value Then
-                                        strPcINH = strPcINH & Format(.LeaveEntitlementDetailRow("UAGENDAT"), "dd.MM.yyyy") & "|"
+                                    If .LeaveRequestDetailRow("UAGENDAT") IsNot System.DBNull.Value Then
+                                        strPcINH = strPcINH & Format(.LeaveRequestDetailRow("UAGENDAT"), "dd.MM.yyyy") & "|"
                                     Else
                                         strPcINH = strPcINH & "|"
                                     End If
-                                    If .LeaveEntitlementDetailRow("UAABGELDAT") IsNot System.DBNull.Value Then
-                                        strPcINH = strPcINH & Format(.LeaveEntitlementDetailRow("UAABGELDAT"), "dd.MM.yyyy") & "|"
+                                    If .LeaveRequestDetailRow("UAABGELDAT") IsNot System.DBNull.Value Then
+                                        strPcINH = strPcINH & Format(.LeaveRequestDetailRow("UAABGELDAT"), "dd.MM.yyyy") & "|"
                                     Else
                                         strPcINH = strPcINH & "|"
                                     End If
-                                    If .LeaveEntitlementDetailRow("UABESCHDAT") IsNot System.DBNull.Value Then
-                                        strPcINH = strPcINH & Format(.LeaveEntitlementDetailRow("UABESCHDAT"), "dd.MM.yyyy") & "|"
+                                    If .LeaveRequestDetailRow("UABESCHDAT") IsNot System.DBNull.Value Then
+                                        strPcINH = strPcINH & Format(.LeaveRequestDetailRow("UABESCHDAT"), "dd.MM.yyyy") & "|"
                                     Else
                                         strPcINH = strPcINH & "|"
                                     End If
-                                    strPcINH = strPcINH & .LeaveEntitlementDetailRow("UABEMERK").ToString & "|"
-                                    strPcINH = strPcINH & .LeaveEntitlementDetailRow("UALFDNR").ToString & "|"
+                                    strPcINH = strPcINH & .LeaveRequestDetailRow("UABEMERK").ToString & "|"
+                                    strPcINH = strPcINH & .LeaveRequestDetailRow("UALFDNR").ToString & "|"
                                     strPcINH = Replace(strPcINH, "ü", "ue")
                                     strPcINH = Replace(strPcINH, "ä", "ae")
                                     strPcINH = Replace(strPcINH, "ö", "oe")
@@ -1789,68 +1789,68 @@ Public Class frmMAIN
                                         strSPL = strPcINH.Split("|")
                                         If strSPL(0) = "" Then
                                             strBUG = "BU-430-3"
-                                            .LeaveEntitlementRow = .LeaveEntitlementTable.NewRow()
+                                            .LeaveRequestRow = .LeaveRequestTable.NewRow()
                                             bolPcNEW = True
                                         Else
                                             strBUG = "BU-430-4"
-                                            .LeaveEntitlementSequence = strSPL(0)
+                                            .LeaveRequestSequence = strSPL(0)
                                             If .tUA_FIND = True Then
                                                 bolPcNEW = False
                                             Else
-                                                .LeaveEntitlementRow = .LeaveEntitlementTable.NewRow()
+                                                .LeaveRequestRow = .LeaveRequestTable.NewRow()
                                                 bolPcNEW = True
                                             End If
                                         End If
 
                                         strBUG = "BU-430-5"
-                                        .LeaveEntitlementRow("UAMANR") = .tSUMANR
+                                        .LeaveRequestRow("UAMANR") = .tSUMANR
                                         strBUG = "BU-430-6"
-                                        .LeaveEntitlementRow("UASTORT") = .tSUSTORT
+                                        .LeaveRequestRow("UASTORT") = .tSUSTORT
                                         strBUG = "BU-430-7"
-                                        .LeaveEntitlementRow("UAPNNR") = strSPL(1)
+                                        .LeaveRequestRow("UAPNNR") = strSPL(1)
 
                                         Select Case CInt(strSPL(2))
                                             Case Is = 8010
                                                 strBUG = "BU-430-8"
-                                                .LeaveEntitlementRow("UASTATUS") = 1
-                                                .LeaveEntitlementRow("UAERFDAT") = CDate(strDATUMN)
+                                                .LeaveRequestRow("UASTATUS") = 1
+                                                .LeaveRequestRow("UAERFDAT") = CDate(strDATUMN)
                                             Case Is = 8020
                                                 strBUG = "BU-430-9"
-                                                .LeaveEntitlementRow("UASTATUS") = 2
-                                                .LeaveEntitlementRow("UABEARBDAT") = CDate(strDATUMN)
+                                                .LeaveRequestRow("UASTATUS") = 2
+                                                .LeaveRequestRow("UABEARBDAT") = CDate(strDATUMN)
                                             Case Is = 8030
                                                 strBUG = "BU-430-10"
-                                                .LeaveEntitlementRow("UASTATUS") = 3
-                                                .LeaveEntitlementRow("UAGENDAT") = CDate(strDATUMN)
+                                                .LeaveRequestRow("UASTATUS") = 3
+                                                .LeaveRequestRow("UAGENDAT") = CDate(strDATUMN)
                                             Case Is = 8040
                                                 strBUG = "BU-430-11"
-                                                .LeaveEntitlementRow("UASTATUS") = 4
-                                                .LeaveEntitlementRow("UAABGELDAT") = CDate(strDATUMN)
+                                                .LeaveRequestRow("UASTATUS") = 4
+                                                .LeaveRequestRow("UAABGELDAT") = CDate(strDATUMN)
                                             Case Is = 8050
                                                 strBUG = "BU-430-12"
-                                                .LeaveEntitlementRow("UASTATUS") = 8
-                                                .LeaveEntitlementRow("UABESCHDAT") = CDate(strDATUMN)
+                                                .LeaveRequestRow("UASTATUS") = 8
+                                                .LeaveRequestRow("UABESCHDAT") = CDate(strDATUMN)
                                             Case Is = 8060
                                                 strBUG = "BU-430-13"
-                                                .LeaveEntitlementRow("UASTATUS") = 9
-                                                .LeaveEntitlementRow("UALOESCH") = CDate(strDATUMN)
+                                                .LeaveRequestRow("UASTATUS") = 9
+                                                .LeaveRequestRow("UALOESCH") = CDate(strDATUMN)
                                         End Select
 
                                         strBUG = "BU-430-14"
-                                        .LeaveEntitlementRow("UAVONDAT") = CDate(strSPL(3))
+                                        .LeaveRequestRow("UAVONDAT") = CDate(strSPL(3))
                                         strBUG = "BU-430-15"
-                                        .LeaveEntitlementRow("UABISDAT") = CDate(strSPL(4))
+                                        .LeaveRequestRow("UABISDAT") = CDate(strSPL(4))
                                         strBUG = "BU-430-16"
-                                        .LeaveEntitlementRow("UAVONTYP") = CByte(strSPL(5))
+                                        .LeaveRequestRow("UAVONTYP") = CByte(strSPL(5))
                                         strBUG = "BU-430-17"
-                                        .LeaveEntitlementRow("UABISTYP") = CByte(strSPL(6))
+                                        .LeaveRequestRow("UABISTYP") = CByte(strSPL(6))
                                         strBUG = "BU-430-18"
-                                        .LeaveEntitlementRow("UABEMERK") = strSPL(7).ToString
+                                        .LeaveRequestRow("UABEMERK") = strSPL(7).ToString
                                         strBUG = "BU-430-19"
-                                        .LeaveEntitlementRow("UAURLTYP") = CByte(strSPL(8))
+                                        .LeaveRequestRow("UAURLTYP") = CByte(strSPL(8))
                                         strBUG = "BU-430-20"
                                         If bolPcNEW = True Then
-                                            .LeaveEntitlementTable.Rows.Add(.LeaveEntitlementRow)
+                                            .LeaveRequestTable.Rows.Add(.LeaveRequestRow)
                                         End If
 
                                         strBUG = "BU-430-21"
