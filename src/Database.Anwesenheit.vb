@@ -131,14 +131,14 @@ Partial Public Class Database
 
 
     ''' <summary>
-    ''' Loads the whole tblAbteilung table through FileConnection into AbsenceTable. tAB_FIND then
+    ''' Loads the whole tblAbteilung table through FileConnection into DepartmentTable. tAB_FIND then
     ''' searches that table and tAB_UPDATE writes it back.
     ''' </summary>
     Public Function tAB_OPEN() As Boolean
 
         Try
 
-            With Me.AbsenceCommand
+            With Me.DepartmentCommand
                 .Connection = Me.FileConnection
                 .CommandText = "tblAbteilung"
                 ' TableDirect makes the command text a table name rather than a query, so every
@@ -147,18 +147,18 @@ Partial Public Class Database
 
             End With
 
-            With Me.AbsenceAdapter
-                .SelectCommand = Me.AbsenceCommand
+            With Me.DepartmentAdapter
+                .SelectCommand = Me.DepartmentCommand
             End With
 
             '3. Fill Dataset 
-            Me.AbsenceAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
-            ' AddWithKey copies the table's primary key into AbsenceTable, which tAB_FIND relies
+            Me.DepartmentAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+            ' AddWithKey copies the table's primary key into DepartmentTable, which tAB_FIND relies
             ' on: Rows.Find throws MissingPrimaryKeyException on a table without a key. Fill opens
             ' FileConnection if it is closed and closes it again afterwards. Because a key is
             ' present and the table is not cleared, a second fill merges rows with matching keys
             ' instead of adding duplicates.
-            Me.AbsenceAdapter.Fill(Me.AbsenceTable)
+            Me.DepartmentAdapter.Fill(Me.DepartmentTable)
 
             Return True
         Catch Excep As Exception
@@ -170,22 +170,22 @@ Partial Public Class Database
     End Function
 
     ''' <summary>
-    ''' Fills AbsenceDetailTable from the command CRECOMM returns for strPcSQL, strPcMANR and
+    ''' Fills DepartmentDetailTable from the command CRECOMM returns for strPcSQL, strPcMANR and
     ''' strPcSTORT, so all three shared fields must be set before the call. The adapter is not set
     ''' to AddWithKey and the table is not cleared, so unless the table already carries a key, a
     ''' repeated call appends the new rows after the old ones.
     ''' </summary>
     Public Function tAB_OPEN_SQL() As Boolean
 
-        AbsenceDetailCommand = Me.CRECOMM(strPcSQL, strPcMANR, strPcSTORT)
+        DepartmentDetailCommand = Me.CRECOMM(strPcSQL, strPcMANR, strPcSTORT)
 
         Try
 
-            With Me.AbsenceDetailAdapter
-                .SelectCommand = AbsenceDetailCommand
+            With Me.DepartmentDetailAdapter
+                .SelectCommand = DepartmentDetailCommand
             End With
 
-            Me.AbsenceDetailAdapter.Fill(AbsenceDetailTable)
+            Me.DepartmentDetailAdapter.Fill(DepartmentDetailTable)
 
             Return True
         Catch Excep As Exception
@@ -201,17 +201,17 @@ Partial Public Class Database
 
             ' The three values must be given in the same order as the key columns of tblAbteilung.
             ' The key exists only after tAB_OPEN has filled the table with AddWithKey.
-            AbsenceRow = AbsenceTable.Rows.Find(New Object() {strPcMANR, strPcSTORT, AbsenceNumber})
+            DepartmentRow = DepartmentTable.Rows.Find(New Object() {strPcMANR, strPcSTORT, DepartmentNumber})
 
-            If Not AbsenceRow Is Nothing Then
+            If Not DepartmentRow Is Nothing Then
                 ' CStr on a NULL ABBEZ cell throws InvalidCastException, which ends in the error
                 ' box and a False result.
-                AbsenceDescription = CStr(AbsenceRow("ABBEZ"))
+                DepartmentDescription = CStr(DepartmentRow("ABBEZ"))
 
             Else
                 ' A miss still returns True. Callers get the placeholder text instead of a name
                 ' and can display it without checking for a missing row.
-                AbsenceDescription = "F E H L T"
+                DepartmentDescription = "F E H L T"
             End If
 
             Return True
@@ -224,7 +224,7 @@ Partial Public Class Database
     End Function
 
     ''' <summary>
-    ''' Writes changes made to AbsenceTable back through a builder bound to AbsenceAdapter. The
+    ''' Writes changes made to DepartmentTable back through a builder bound to DepartmentAdapter. The
     ''' builder needs the select command that tAB_OPEN assigns to the adapter, so that method must
     ''' have run first.
     ''' </summary>
@@ -232,9 +232,9 @@ Partial Public Class Database
 
         Try
 
-            SharedCommandBuilder = New OleDbCommandBuilder(Me.AbsenceAdapter)
+            SharedCommandBuilder = New OleDbCommandBuilder(Me.DepartmentAdapter)
             '3. Update - the adapter writes the DataTable back to the table
-            Me.AbsenceAdapter.Update(Me.AbsenceTable)
+            Me.DepartmentAdapter.Update(Me.DepartmentTable)
 
             Return True
         Catch Excep As Exception
@@ -246,15 +246,15 @@ Partial Public Class Database
     End Function
 
     ''' <summary>
-    ''' Disposes the command and adapter of tblAbteilung and empties AbsenceTable. Unsaved rows are
+    ''' Disposes the command and adapter of tblAbteilung and empties DepartmentTable. Unsaved rows are
     ''' lost, so tAB_UPDATE comes first when changes must be kept.
     ''' </summary>
     Public Function tAB_CLOSE() As Boolean
         Try
-            AbsenceCommand.Dispose()
-            AbsenceAdapter.Dispose()
-            AbsenceTable.Clear()
-            AbsenceTable.Dispose()
+            DepartmentCommand.Dispose()
+            DepartmentAdapter.Dispose()
+            DepartmentTable.Clear()
+            DepartmentTable.Dispose()
 
             Return True
         Catch Excep As Exception
@@ -266,14 +266,14 @@ Partial Public Class Database
     End Function
 
     ''' <summary>
-    ''' Tears down the detail set filled by tAB_OPEN_SQL. AbsenceTable and its adapter stay open.
+    ''' Tears down the detail set filled by tAB_OPEN_SQL. DepartmentTable and its adapter stay open.
     ''' </summary>
     Public Function tABF_CLOSE() As Boolean
         Try
-            AbsenceDetailCommand.Dispose()
-            AbsenceDetailAdapter.Dispose()
-            AbsenceDetailTable.Clear()
-            AbsenceDetailTable.Dispose()
+            DepartmentDetailCommand.Dispose()
+            DepartmentDetailAdapter.Dispose()
+            DepartmentDetailTable.Clear()
+            DepartmentDetailTable.Dispose()
 
             Return True
         Catch Excep As Exception

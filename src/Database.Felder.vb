@@ -409,19 +409,19 @@ Partial Public Class Database
     '****************************************************************************
     '*  AB-Daten (Abteilung)                                                    *
     '****************************************************************************
-    Public AbsenceRow As DataRow
+    Public DepartmentRow As DataRow
 
     '****************************************************************************
     '*  ABF-Daten (Abteilung-Felder)                                            *
     '****************************************************************************
-    Public AbsenceDetailRow As DataRow
+    Public DepartmentDetailRow As DataRow
 
     '** Tabellenfelder **
-    Public AbsenceSequence As Long
+    Public DepartmentSequence As Long
     Public tABMANR As String
     Public tABSTORT As String
-    Public AbsenceNumber As String
-    Public AbsenceDescription As String
+    Public DepartmentNumber As String
+    Public DepartmentDescription As String
 
     '****************************************************************************
     '*  AC-Daten (Auftrag-Code)                                                    *

@@ -115,12 +115,12 @@ Partial Public Class Database
     ''' this table gets no primary key and cannot be searched with Rows.Find.
     ''' </summary>
     Private GenericTable As New DataTable
-    Private AbsenceCommand As New OleDbCommand
-    Private AbsenceAdapter As New OleDbDataAdapter
-    Private AbsenceTable As New DataTable
-    Private AbsenceDetailCommand As New OleDbCommand
-    Private AbsenceDetailAdapter As New OleDbDataAdapter
-    Private AbsenceDetailTable As New DataTable
+    Private DepartmentCommand As New OleDbCommand
+    Private DepartmentAdapter As New OleDbDataAdapter
+    Private DepartmentTable As New DataTable
+    Private DepartmentDetailCommand As New OleDbCommand
+    Private DepartmentDetailAdapter As New OleDbDataAdapter
+    Private DepartmentDetailTable As New DataTable
     Private AccessControlCommand As New OleDbCommand
     Private AccessControlAdapter As New OleDbDataAdapter
     Private AccessControlTable As New DataTable
