@@ -435,25 +435,25 @@ Partial Public Class Database
 #Region "ttmpAnwesendKorrektur"
 
     ''' <summary>
-    ''' Loads ttmpAnwesendKorrektur through conTMP into ClockInTable with its key. Unlike tAT_OPEN
+    ''' Loads ttmpAnwesendKorrektur through conTMP into AttendanceCorrectionTable with its key. Unlike tAT_OPEN
     ''' it does not clear the table first, so a reopen merges incoming rows into those already held.
     ''' </summary>
     Public Function tAK_OPEN() As Boolean
         Try
-            With Me.ClockInCommand
+            With Me.AttendanceCorrectionCommand
                 .Connection = Me.conTMP
                 .CommandText = "ttmpAnwesendKorrektur"
                 .CommandType = CommandType.TableDirect
 
             End With
 
-            With Me.ClockInAdapter
-                .SelectCommand = Me.ClockInCommand
+            With Me.AttendanceCorrectionAdapter
+                .SelectCommand = Me.AttendanceCorrectionCommand
             End With
 
             '3. Fill Dataset
-            Me.ClockInAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
-            Me.ClockInAdapter.Fill(Me.ClockInTable)
+            Me.AttendanceCorrectionAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+            Me.AttendanceCorrectionAdapter.Fill(Me.AttendanceCorrectionTable)
 
             Return True
         Catch Excep As Exception
@@ -465,18 +465,18 @@ Partial Public Class Database
     End Function
 
     ''' <summary>
-    ''' Uses whatever command is already in ClockInDetailCommand; it is not built here, so it must
-    ''' be assigned before the call. ClockInDetailTable is cleared first, so each call leaves only
+    ''' Uses whatever command is already in AttendanceCorrectionDetailCommand; it is not built here, so it must
+    ''' be assigned before the call. AttendanceCorrectionDetailTable is cleared first, so each call leaves only
     ''' the result of the latest query.
     ''' </summary>
     Public Function tAK_OPEN_SQL() As Boolean
         Try
-            Me.ClockInDetailTable.Clear()
-            With Me.ClockInDetailAdapter
-                .SelectCommand = ClockInDetailCommand
+            Me.AttendanceCorrectionDetailTable.Clear()
+            With Me.AttendanceCorrectionDetailAdapter
+                .SelectCommand = AttendanceCorrectionDetailCommand
             End With
 
-            Me.ClockInDetailAdapter.Fill(Me.ClockInDetailTable)
+            Me.AttendanceCorrectionDetailAdapter.Fill(Me.AttendanceCorrectionDetailTable)
 
             Return True
         Catch Excep As Exception
@@ -493,9 +493,9 @@ Partial Public Class Database
 
             ' The shared builder field now refers to this adapter's builder, replacing the one set
             ' by any earlier UPDATE method.
-            SharedCommandBuilder = New OleDbCommandBuilder(Me.ClockInAdapter)
+            SharedCommandBuilder = New OleDbCommandBuilder(Me.AttendanceCorrectionAdapter)
             '3. Update - the adapter writes the DataTable back to the table
-            Me.ClockInAdapter.Update(Me.ClockInTable)
+            Me.AttendanceCorrectionAdapter.Update(Me.AttendanceCorrectionTable)
 
             Return True
         Catch Excep As Exception
@@ -507,15 +507,15 @@ Partial Public Class Database
     End Function
 
     ''' <summary>
-    ''' Releases the correction table's command and adapter and empties ClockInTable. Pending
+    ''' Releases the correction table's command and adapter and empties AttendanceCorrectionTable. Pending
     ''' changes are dropped unless tAK_UPDATE ran first.
     ''' </summary>
     Public Function tAK_CLOSE() As Boolean
         Try
-            ClockInCommand.Dispose()
-            ClockInAdapter.Dispose()
-            ClockInTable.Clear()
-            ClockInTable.Dispose()
+            AttendanceCorrectionCommand.Dispose()
+            AttendanceCorrectionAdapter.Dispose()
+            AttendanceCorrectionTable.Clear()
+            AttendanceCorrectionTable.Dispose()
 
             Return True
         Catch Excep As Exception

@@ -198,7 +198,7 @@ Partial Public Class Database
     Public BookingPositionSequence As Long     'LfdNr.
     ''' <summary>
     ''' BookingPositionTime and BookingPositionCode are Long, while the comparable clock-in and
-    ''' punch fields (ClockInTime, tBUPZEIT, tBUPBSKEY) are Integer. Copying them across narrows and
+    ''' punch fields (AttendanceCorrectionTime, tBUPZEIT, tBUPBSKEY) are Integer. Copying them across narrows and
     ''' throws OverflowException above 2,147,483,647.
     ''' </summary>
     Public BookingPositionTime As Long      'Zeit
@@ -240,23 +240,23 @@ Partial Public Class Database
     '****************************************************************************
     '*  AK-Daten                                                           *
     '****************************************************************************
-    Public ClockInRow As DataRow
+    Public AttendanceCorrectionRow As DataRow
 
     '****************************************************************************
     '*  AKF-Daten (Arbeitskonto-Felder)                                         *
     '****************************************************************************
-    Public ClockInDetailRow As DataRow
+    Public AttendanceCorrectionDetailRow As DataRow
 
     '** Tabellenfelder **
-    Public ClockInBookingSequence As Long     'Buchungs.LfdNr
-    Public ClockInSequence As Long     'Tagesinfo LfdNr.
-    Public ClockInTime As Integer   'Zeit
+    Public AttendanceCorrectionBookingSequence As Long     'Buchungs.LfdNr
+    Public AttendanceCorrectionSequence As Long     'Tagesinfo LfdNr.
+    Public AttendanceCorrectionTime As Integer   'Zeit
     ''' <summary>
     ''' tAKBSKEY is Integer, the same type as tBSKEY in the booking-code area, so the two compare
     ''' directly.
     ''' </summary>
     Public tAKBSKEY As Integer  'BS-Key
-    Public ClockInGps As String     'GPS
+    Public AttendanceCorrectionGps As String     'GPS
 
     '****************************************************************************
     '*  AM-Daten                                           *

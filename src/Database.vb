@@ -77,12 +77,12 @@ Partial Public Class Database
     Private _workPlanCommand As New OleDbCommand
     Private _workPlanAdapter As New OleDbDataAdapter
     Private _workPlanTable As New DataTable
-    Private ClockInCommand As New OleDbCommand
-    Private ClockInAdapter As New OleDbDataAdapter
-    Private ClockInTable As New DataTable
-    Private ClockInDetailCommand As New OleDbCommand
-    Private ClockInDetailAdapter As New OleDbDataAdapter
-    Private ClockInDetailTable As New DataTable
+    Private AttendanceCorrectionCommand As New OleDbCommand
+    Private AttendanceCorrectionAdapter As New OleDbDataAdapter
+    Private AttendanceCorrectionTable As New DataTable
+    Private AttendanceCorrectionDetailCommand As New OleDbCommand
+    Private AttendanceCorrectionDetailAdapter As New OleDbDataAdapter
+    Private AttendanceCorrectionDetailTable As New DataTable
     Private MonthlyAttendanceCommand As New OleDbCommand
     Private MonthlyAttendanceAdapter As New OleDbDataAdapter
     Private MonthlyAttendanceTable As New DataTable
