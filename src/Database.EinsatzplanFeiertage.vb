@@ -21,21 +21,21 @@ Partial Public Class Database
     ''' Row found by the last tLE_FIND, or Nothing after a miss; edits made to it reach the database
     ''' only through tLE_UPDATE.
     ''' </summary>
-    Public ServiceRow As DataRow                                  ' DataRow   zu tblEinstellungen
+    Public SettingRow As DataRow                                  ' DataRow   zu tblEinstellungen
     ''' <summary>
     ''' Copy of lngPcOBJNR when tLE_FIND finds a row, 0 when it does not, so callers test it for a
     ''' miss.
     ''' </summary>
-    Public ServiceObjectNumber As Long
+    Public SettingObjectNumber As Long
     ''' <summary>
-    ''' ServiceField1 to ServiceField5 mirror columns LEF01 to LEF05 of the found row; each is ""
+    ''' SettingField1 to SettingField5 mirror columns LEF01 to LEF05 of the found row; each is ""
     ''' when its column is DBNull or no row was found.
     ''' </summary>
-    Public ServiceField1 As String
-    Public ServiceField2 As String
-    Public ServiceField3 As String
-    Public ServiceField4 As String
-    Public ServiceField5 As String
+    Public SettingField1 As String
+    Public SettingField2 As String
+    Public SettingField3 As String
+    Public SettingField4 As String
+    Public SettingField5 As String
     'END ablauf tblEinstellungen
 
     'Table tblEinsatzplan
@@ -521,19 +521,19 @@ Partial Public Class Database
         ' FileConnection.
         Try
             'Table tblEinstellungen
-            With ServiceCommand
+            With SettingCommand
                 .Connection = LocalConnection
                 .CommandText = "tblEinstellungen"
                 .CommandType = CommandType.TableDirect
             End With
 
-            With ServiceAdapter
-                .SelectCommand = ServiceCommand             ' Command zuweisen
+            With SettingAdapter
+                .SelectCommand = SettingCommand             ' Command zuweisen
             End With
 
             ' The key here is the single column that tLE_FIND searches with lngPcOBJNR.
-            ServiceAdapter.MissingSchemaAction = System.Data.MissingSchemaAction.AddWithKey ' Schema abrufen 
-            ServiceAdapter.Fill(ServiceTable)
+            SettingAdapter.MissingSchemaAction = System.Data.MissingSchemaAction.AddWithKey ' Schema abrufen 
+            SettingAdapter.Fill(SettingTable)
 
             tLE_OPEN = True
         Catch ex As Exception
@@ -544,27 +544,27 @@ Partial Public Class Database
     End Function
 
     ''' <summary>
-    ''' Looks up the settings row for lngPcOBJNR and copies LEF01 to LEF05 into ServiceField1 to
-    ''' ServiceField5.
+    ''' Looks up the settings row for lngPcOBJNR and copies LEF01 to LEF05 into SettingField1 to
+    ''' SettingField5.
     ''' </summary>
     Public Function tLE_FIND() As Boolean
 
         Try
             ' Clearing all five first gives "" for a miss and for any DBNull column, because the
             ' assignments below are conditional; for example, a row with only LEF01 and LEF03 set
-            ' leaves ServiceField2, ServiceField4 and ServiceField5 as "".
-            ServiceField1 = "" : ServiceField2 = "" : ServiceField3 = "" : ServiceField4 = "" : ServiceField5 = ""
-            ServiceRow = ServiceTable.Rows.Find(New Object() {lngPcOBJNR})
-            If Not ServiceRow Is Nothing Then
-                ServiceObjectNumber = lngPcOBJNR
-                If Not (ServiceRow("LEF01") Is System.DBNull.Value) Then ServiceField1 = ServiceRow("LEF01")
-                If Not (ServiceRow("LEF02") Is System.DBNull.Value) Then ServiceField2 = ServiceRow("LEF02")
-                If Not (ServiceRow("LEF03") Is System.DBNull.Value) Then ServiceField3 = ServiceRow("LEF03")
-                If Not (ServiceRow("LEF04") Is System.DBNull.Value) Then ServiceField4 = ServiceRow("LEF04")
-                If Not (ServiceRow("LEF05") Is System.DBNull.Value) Then ServiceField5 = ServiceRow("LEF05")
+            ' leaves SettingField2, SettingField4 and SettingField5 as "".
+            SettingField1 = "" : SettingField2 = "" : SettingField3 = "" : SettingField4 = "" : SettingField5 = ""
+            SettingRow = SettingTable.Rows.Find(New Object() {lngPcOBJNR})
+            If Not SettingRow Is Nothing Then
+                SettingObjectNumber = lngPcOBJNR
+                If Not (SettingRow("LEF01") Is System.DBNull.Value) Then SettingField1 = SettingRow("LEF01")
+                If Not (SettingRow("LEF02") Is System.DBNull.Value) Then SettingField2 = SettingRow("LEF02")
+                If Not (SettingRow("LEF03") Is System.DBNull.Value) Then SettingField3 = SettingRow("LEF03")
+                If Not (SettingRow("LEF04") Is System.DBNull.Value) Then SettingField4 = SettingRow("LEF04")
+                If Not (SettingRow("LEF05") Is System.DBNull.Value) Then SettingField5 = SettingRow("LEF05")
             Else
-                ' ServiceObjectNumber = 0 is the only miss marker; the return value stays True.
-                ServiceObjectNumber = 0
+                ' SettingObjectNumber = 0 is the only miss marker; the return value stays True.
+                SettingObjectNumber = 0
             End If
             tLE_FIND = True
         Catch ex As Exception
@@ -575,12 +575,12 @@ Partial Public Class Database
     End Function
 
     ''' <summary>
-    ''' Saves ServiceTable changes over LocalConnection through a freshly built command builder.
+    ''' Saves SettingTable changes over LocalConnection through a freshly built command builder.
     ''' </summary>
     Public Function tLE_UPDATE() As Boolean
         Try
-            SharedCommandBuilder = New OleDbCommandBuilder(ServiceAdapter)
-            ServiceAdapter.Update(ServiceTable)
+            SharedCommandBuilder = New OleDbCommandBuilder(SettingAdapter)
+            SettingAdapter.Update(SettingTable)
             tLE_UPDATE = True
         Catch ex As Exception
             strPcERRMES = "QTMEXC10/Error tblEinstellungen(lokal)_UPDATE: " & ex.Message & vbLf & "Reason: " & Right(ex.StackTrace, 50) & vbLf & "Source: " & ex.Source
@@ -595,10 +595,10 @@ Partial Public Class Database
     ''' </summary>
     Public Function tLE_CLOSE() As Boolean
         Try
-            ServiceCommand.Dispose()
-            ServiceAdapter.Dispose()
-            ServiceTable.Clear()
-            ServiceTable.Dispose()
+            SettingCommand.Dispose()
+            SettingAdapter.Dispose()
+            SettingTable.Clear()
+            SettingTable.Dispose()
             tLE_CLOSE = True
         Catch ex As Exception
             strPcERRMES = "QTMEXC10/Error tblEinstellungen(lokal)_CLOSE: " & ex.Message & vbLf & "Reason: " & Right(ex.StackTrace, 50) & vbLf & "Source: " & ex.Source

@@ -83,7 +83,7 @@ Partial Public Class Database
     Public ObjectRow As DataRow
 
     ''' <summary>
-    ''' ObjectNumber is Long, the same type as CaptionObject and ServiceObjectNumber, so these can
+    ''' ObjectNumber is Long, the same type as CaptionObject and SettingObjectNumber, so these can
     ''' be compared with each other without conversion.
     ''' </summary>
     Public ObjectNumber As Long     'Objekt Nr.

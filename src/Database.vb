@@ -71,9 +71,9 @@ Partial Public Class Database
     Private _bookingPositionCommand As New OleDbCommand
     Private _bookingPositionAdapter As New OleDbDataAdapter
     Private _bookingPositionTable As New DataTable
-    Private ServiceCommand As New OleDbCommand
-    Private ServiceAdapter As New OleDbDataAdapter
-    Private ServiceTable As New DataTable
+    Private SettingCommand As New OleDbCommand
+    Private SettingAdapter As New OleDbDataAdapter
+    Private SettingTable As New DataTable
     Private _workPlanCommand As New OleDbCommand
     Private _workPlanAdapter As New OleDbDataAdapter
     Private _workPlanTable As New DataTable
