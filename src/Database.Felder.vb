@@ -752,20 +752,20 @@ Partial Public Class Database
     '****************************************************************************
     '*  PK-Daten (Personal-Kontakt)
     '****************************************************************************
-    Public PersonnelCardRow As DataRow
+    Public PersonnelCalendarRow As DataRow
 
     '****************************************************************************
     '*  PKF-Kontakt-Felder
     '****************************************************************************
-    Public PersonnelCardDetailRow As DataRow
+    Public PersonnelCalendarDetailRow As DataRow
 
     '** Tabellenfelder **
     Public tPKID As Long        'ID
-    Public PersonnelCardClientNumber As String    'Mandant
+    Public PersonnelCalendarClientNumber As String    'Mandant
     Public tPKSTORT As String    'Standort
-    Public PersonnelCardPersonNumber As String    'Personal-Nr.
+    Public PersonnelCalendarPersonNumber As String    'Personal-Nr.
     Public tPKDATUM As Integer      'Datum
-    Public PersonnelCardType As String    'Typ
+    Public PersonnelCalendarType As String    'Typ
     Public tPKBEMERK As String   'Bemerkung
 
     '****************************************************************************

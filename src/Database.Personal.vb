@@ -634,21 +634,21 @@ Partial Public Class Database
         Try
             ' Sets up the calendar table the same way as tPN_OPEN. Because it has no Clear, a
             ' repeated fill updates rows with matching keys and adds new ones.
-            With PersonnelCardCommand
+            With PersonnelCalendarCommand
                 .Connection = FileConnection
                 .CommandText = "tblPersonalKalender"
                 .CommandType = CommandType.TableDirect
             End With
 
-            With PersonnelCardAdapter
-                .SelectCommand = PersonnelCardCommand
+            With PersonnelCalendarAdapter
+                .SelectCommand = PersonnelCalendarCommand
             End With
 
             ' No PrimaryKey is set by hand here, so lookups rely entirely on the key AddWithKey
             ' reads from the database. tPK_FIND passes four key values: company, location, staff
             ' number and date.
-            PersonnelCardAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey  'PrimaryKey bestimmen
-            PersonnelCardAdapter.Fill(PersonnelCardTable)  'Holt auch PrimaryKey
+            PersonnelCalendarAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey  'PrimaryKey bestimmen
+            PersonnelCalendarAdapter.Fill(PersonnelCalendarTable)  'Holt auch PrimaryKey
 
             tPK_OPEN = True
         Catch ex As Exception
@@ -662,15 +662,15 @@ Partial Public Class Database
         'Return.Error.Exit in [tblPersonalKalender_FIND]
         Try
             'SQL ausführen
-            With PersonnelCardDetailAdapter
-                ' The adapter uses whatever PersonnelCardDetailCommand currently holds, so that
+            With PersonnelCalendarDetailAdapter
+                ' The adapter uses whatever PersonnelCalendarDetailCommand currently holds, so that
                 ' command must be prepared before this call.
-                .SelectCommand = PersonnelCardDetailCommand
+                .SelectCommand = PersonnelCalendarDetailCommand
             End With
 
-            ' PersonnelCardDetailTable is not cleared here. Without a key in the table, rows from
+            ' PersonnelCalendarDetailTable is not cleared here. Without a key in the table, rows from
             ' this fill are added after any rows already in it.
-            PersonnelCardDetailAdapter.Fill(PersonnelCardDetailTable)
+            PersonnelCalendarDetailAdapter.Fill(PersonnelCalendarDetailTable)
 
             tPK_OPEN_SQL = True
         Catch ex As Exception
@@ -683,22 +683,22 @@ Partial Public Class Database
     Public Function tPK_FIND() As Boolean
         Try
             'Suche nach PrimaryKey
-            PersonnelCardRow = PersonnelCardTable.Rows.Find(New Object() {strPcMANR, strPcSTORT, PersonNumber, lngPcDATUM})
+            PersonnelCalendarRow = PersonnelCalendarTable.Rows.Find(New Object() {strPcMANR, strPcSTORT, PersonNumber, lngPcDATUM})
 
             ' On a hit, the key columns, the type and the remark are copied into shared fields. A
             ' null remark becomes "".
-            If Not (PersonnelCardRow Is Nothing) Then
-                tPKID = PersonnelCardRow("PKID")
-                PersonnelCardClientNumber = PersonnelCardRow("PKMANR")
-                tPKSTORT = PersonnelCardRow("PKSTORT")
-                PersonnelCardPersonNumber = PersonnelCardRow("PKPNNR")
-                tPKDATUM = PersonnelCardRow("PKDATUM")
-                PersonnelCardType = PersonnelCardRow("PKTYP")
+            If Not (PersonnelCalendarRow Is Nothing) Then
+                tPKID = PersonnelCalendarRow("PKID")
+                PersonnelCalendarClientNumber = PersonnelCalendarRow("PKMANR")
+                tPKSTORT = PersonnelCalendarRow("PKSTORT")
+                PersonnelCalendarPersonNumber = PersonnelCalendarRow("PKPNNR")
+                tPKDATUM = PersonnelCalendarRow("PKDATUM")
+                PersonnelCalendarType = PersonnelCalendarRow("PKTYP")
 
-                If (PersonnelCardRow("PKBEMERK") Is System.DBNull.Value) Then
+                If (PersonnelCalendarRow("PKBEMERK") Is System.DBNull.Value) Then
                     tPKBEMERK = ""
                 Else
-                    tPKBEMERK = PersonnelCardRow("PKBEMERK")
+                    tPKBEMERK = PersonnelCalendarRow("PKBEMERK")
                 End If
             Else
                 ' tPKID = 0 is the only not-found signal. The other calendar fields keep their

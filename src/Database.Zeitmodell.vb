@@ -14,11 +14,11 @@ Partial Public Class Database
             ' statements from the adapter's select command when Update runs. Those statements need
             ' the primary key loaded when the table was opened. The new builder replaces whatever
             ' SharedCommandBuilder held before.
-            SharedCommandBuilder = New OleDb.OleDbCommandBuilder(PersonnelCardAdapter)
+            SharedCommandBuilder = New OleDb.OleDbCommandBuilder(PersonnelCalendarAdapter)
             ' Update sends one statement for each row whose RowState is Added, Modified or
             ' Deleted, then accepts the changes. A second call with no edits in between writes
             ' nothing.
-            PersonnelCardAdapter.Update(PersonnelCardTable)
+            PersonnelCalendarAdapter.Update(PersonnelCalendarTable)
         Catch ex As Exception : strPcERRMES = "QTMEXC10/Error tblPersonalKalender_UPDATE: " & ex.Message & vbLf & "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 51) & vbLf & "Source: " & ex.Source
             ' The message joins three parts, separated by line feeds: the exception text, the last
             ' 51 characters of its stack trace (the whole trace when it is shorter) and the
@@ -32,10 +32,10 @@ Partial Public Class Database
         Try
             ' Only this table's command, adapter and rows are released. The connection the command
             ' used is not closed here, so other tables on the same connection are unaffected.
-            PersonnelCardCommand.Dispose()
-            PersonnelCardAdapter.Dispose()
-            PersonnelCardTable.Clear()
-            PersonnelCardTable.Dispose()
+            PersonnelCalendarCommand.Dispose()
+            PersonnelCalendarAdapter.Dispose()
+            PersonnelCalendarTable.Clear()
+            PersonnelCalendarTable.Dispose()
         Catch ex As Exception : strPcERRMES = "QTMEXC10/Error tblPersonalKalender_CLOSE: " & ex.Message & vbLf & "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 51) & vbLf & "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tPK_CLOSE = False
@@ -46,10 +46,10 @@ Partial Public Class Database
         Try
             ' This is the same teardown as tPK_CLOSE, but for the detail command, adapter and
             ' table rather than the table-direct ones.
-            PersonnelCardDetailCommand.Dispose()
-            PersonnelCardDetailAdapter.Dispose()
-            PersonnelCardDetailTable.Clear()
-            PersonnelCardDetailTable.Dispose()
+            PersonnelCalendarDetailCommand.Dispose()
+            PersonnelCalendarDetailAdapter.Dispose()
+            PersonnelCalendarDetailTable.Clear()
+            PersonnelCalendarDetailTable.Dispose()
         Catch ex As Exception : strPcERRMES = "QTMEXC10/Error tblPersonalKalender_CLOSE_SQL: " & ex.Message & vbLf & "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tPK_CLOSE_SQL = False

@@ -208,12 +208,12 @@ Partial Public Class Database
     Private PersonNoteCommand As New OleDbCommand
     Private PersonNoteAdapter As New OleDbDataAdapter
     Private PersonNoteTable As New DataTable
-    Private PersonnelCardCommand As New OleDbCommand
-    Private PersonnelCardAdapter As New OleDbDataAdapter
-    Private PersonnelCardTable As New DataTable
-    Private PersonnelCardDetailCommand As New OleDbCommand
-    Private PersonnelCardDetailAdapter As New OleDbDataAdapter
-    Private PersonnelCardDetailTable As New DataTable
+    Private PersonnelCalendarCommand As New OleDbCommand
+    Private PersonnelCalendarAdapter As New OleDbDataAdapter
+    Private PersonnelCalendarTable As New DataTable
+    Private PersonnelCalendarDetailCommand As New OleDbCommand
+    Private PersonnelCalendarDetailAdapter As New OleDbDataAdapter
+    Private PersonnelCalendarDetailTable As New DataTable
     Private ProjectCommand As New OleDbCommand
     Private ProjectAdapter As New OleDbDataAdapter
     Public ProjectTable As New DataTable
