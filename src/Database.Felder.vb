@@ -384,19 +384,19 @@ Partial Public Class Database
     '****************************************************************************
     '*  PM-Daten (Personal-Merker)                              *
     '****************************************************************************
-    Public PersonnelMeasureRow As DataRow
+    Public MonthlySummaryLogRow As DataRow
 
     '** Tabellenfelder **
     Public tPMMANR As String       'Mandant
     Public tPMSTORT As String      'Standort
-    Public PersonnelMeasurePersonNumber As String       'Personal-Nr.
+    Public MonthlySummaryLogPersonNumber As String       'Personal-Nr.
     ''' <summary>
     ''' tPMDATUM is Integer, while booking dates such as tBKDATUM and tBUKDATUM are Long, and
     ''' tPMDRUDAT is a String. The three date representations do not convert into one another
     ''' implicitly without risk of overflow or parse errors.
     ''' </summary>
     Public tPMDATUM As Integer     'm-Datum
-    Public PersonnelMeasureSequence As Long        'LfdNr.
+    Public MonthlySummaryLogSequence As Long        'LfdNr.
     Public tPMNAME As String       'Merker
     Public tPMTEXT As String       'Text
     Public tPMDRUDAT As String       'Druck-Datum
@@ -771,7 +771,7 @@ Partial Public Class Database
     '****************************************************************************
     '*  PR-Daten (Pausentypen)
     '****************************************************************************
-    Public ProjectRow As DataRow
+    Public ProtocolRow As DataRow
 
     '****************************************************************************
     '*  SO-Daten (Sonderart)                                   *

@@ -582,21 +582,21 @@ Partial Public Class Database
     '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
     'ROSA Tabellen
     Public Function t42_OPEN() As Boolean
-        ' Opens the protocol table named by strPcSQLPROT over FileConnection into ProjectTable.
+        ' Opens the protocol table named by strPcSQLPROT over FileConnection into ProtocolTable.
         Try
-            With ProjectCommand
+            With ProtocolCommand
                 .Connection = FileConnection
                 ' Under TableDirect, strPcSQLPROT must hold a table name, not a SELECT statement.
                 .CommandText = strPcSQLPROT
                 .CommandType = CommandType.TableDirect
             End With
-            With ProjectAdapter
-                .SelectCommand = ProjectCommand
+            With ProtocolAdapter
+                .SelectCommand = ProtocolCommand
             End With
-            ProjectAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
-            ' Without a Clear, rows already in ProjectTable are refreshed by key and new rows are
+            ProtocolAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+            ' Without a Clear, rows already in ProtocolTable are refreshed by key and new rows are
             ' appended.
-            ProjectAdapter.Fill(ProjectTable)
+            ProtocolAdapter.Fill(ProtocolTable)
 
             t42_OPEN = True
             Exit Function
@@ -609,11 +609,11 @@ Partial Public Class Database
         End Try
     End Function
     Public Function t42_UPDATE() As Boolean
-        ' Sends all pending ProjectTable changes to the protocol table using builder-generated
+        ' Sends all pending ProtocolTable changes to the protocol table using builder-generated
         ' commands. Generating UPDATE and DELETE needs the key that Fill recorded in t42_OPEN.
         Try
-            SharedCommandBuilder = New OleDbCommandBuilder(ProjectAdapter)
-            ProjectAdapter.Update(ProjectTable)
+            SharedCommandBuilder = New OleDbCommandBuilder(ProtocolAdapter)
+            ProtocolAdapter.Update(ProtocolTable)
             t42_UPDATE = True
             Exit Function
         Catch ex As Exception

@@ -63,22 +63,22 @@ Partial Public Class Database
         Try
             ' Clearing first makes the fill reload the log from scratch. Rows deleted in the
             ' database since the last open do not stay in memory.
-            PersonnelMeasureTable.Clear()
-            With PersonnelMeasureCommand
+            MonthlySummaryLogTable.Clear()
+            With MonthlySummaryLogCommand
                 .Connection = conTMP
                 .CommandText = "ttmpProtokollMonatsabschluss"
                 ' With TableDirect, CommandText is a table name, so the provider returns every row
                 ' and column of the temporary log table with no filter.
                 .CommandType = CommandType.TableDirect
             End With
-            PersonnelMeasureAdapter.SelectCommand = PersonnelMeasureCommand
+            MonthlySummaryLogAdapter.SelectCommand = MonthlySummaryLogCommand
             ' AddWithKey copies the table's primary key into the DataTable schema during the fill.
             ' The command builder in tPM_UPDATE relies on that key to build its UPDATE and DELETE
             ' statements.
-            PersonnelMeasureAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
+            MonthlySummaryLogAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey
             ' Fill opens conTMP if it is closed and returns it to closed afterwards, so no
             ' explicit open is needed here.
-            PersonnelMeasureAdapter.Fill(PersonnelMeasureTable)
+            MonthlySummaryLogAdapter.Fill(MonthlySummaryLogTable)
         Catch ex As Exception : strPcERRMES = "QTMEXC10/Error ttmpProtokollMonatsabschluss_OPEN: " & ex.Message & vbLf & "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tPM_OPEN = False
@@ -90,8 +90,8 @@ Partial Public Class Database
             ' This depends on tPM_OPEN having run, because that fill gave the adapter its select
             ' command and the table its key. Without them the builder cannot produce statements
             ' and Update ends in the Catch.
-            SharedCommandBuilder = New OleDb.OleDbCommandBuilder(PersonnelMeasureAdapter)
-            PersonnelMeasureAdapter.Update(PersonnelMeasureTable)
+            SharedCommandBuilder = New OleDb.OleDbCommandBuilder(MonthlySummaryLogAdapter)
+            MonthlySummaryLogAdapter.Update(MonthlySummaryLogTable)
         Catch ex As Exception : strPcERRMES = "QTMEXC10/Error ttmpProtokollMonatsabschluss_UPDATE: " & ex.Message & vbLf & "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tPM_UPDATE = False
@@ -100,10 +100,10 @@ Partial Public Class Database
     Public Function tPM_CLOSE() As Boolean
         tPM_CLOSE = True
         Try
-            PersonnelMeasureCommand.Dispose()
-            PersonnelMeasureAdapter.Dispose()
-            PersonnelMeasureTable.Clear()
-            PersonnelMeasureTable.Dispose()
+            MonthlySummaryLogCommand.Dispose()
+            MonthlySummaryLogAdapter.Dispose()
+            MonthlySummaryLogTable.Clear()
+            MonthlySummaryLogTable.Dispose()
         Catch ex As Exception : strPcERRMES = "QTMEXC10/Error ttmpProtokollMonatsabschluss_CLOSE: " & ex.Message & vbLf & "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 51) & vbLf & "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tPM_CLOSE = False

@@ -101,9 +101,9 @@ Partial Public Class Database
     Private DayPlanCommand As New OleDbCommand
     Private DayPlanAdapter As New OleDbDataAdapter
     Private DayPlanTable As New DataTable
-    Private PersonnelMeasureCommand As New OleDbCommand
-    Private PersonnelMeasureAdapter As New OleDbDataAdapter
-    Private PersonnelMeasureTable As New DataTable
+    Private MonthlySummaryLogCommand As New OleDbCommand
+    Private MonthlySummaryLogAdapter As New OleDbDataAdapter
+    Private MonthlySummaryLogTable As New DataTable
     ''' <summary>
     ''' t0_OPEN_SQL runs whatever connection and command text the caller has put into this command.
     ''' Nothing in this class sets them up.
@@ -214,9 +214,9 @@ Partial Public Class Database
     Private PersonnelCalendarDetailCommand As New OleDbCommand
     Private PersonnelCalendarDetailAdapter As New OleDbDataAdapter
     Private PersonnelCalendarDetailTable As New DataTable
-    Private ProjectCommand As New OleDbCommand
-    Private ProjectAdapter As New OleDbDataAdapter
-    Public ProjectTable As New DataTable
+    Private ProtocolCommand As New OleDbCommand
+    Private ProtocolAdapter As New OleDbDataAdapter
+    Public ProtocolTable As New DataTable
     Private LocationCommand As New OleDbCommand
     Private LocationAdapter As New OleDbDataAdapter
     Private LocationTable As New DataTable

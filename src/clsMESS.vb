@@ -66,15 +66,15 @@ Public Class clsMESS
             funPROTOKOLL = False
             strPcSQLPROT = "tblPROTOKOLL"
             If cDB.t42_OPEN() Then
-                cDB.ProjectRow = cDB.ProjectTable.NewRow()
-                cDB.ProjectRow("PRDAT") = Format(Now, "yyyyMMdd")
-                cDB.ProjectRow("PRZEIT") = Format(Now, "HHmmss")
-                cDB.ProjectRow("PROBJ") = CStr(lngPcOBJNR)
-                cDB.ProjectRow("PRUSER") = strPcUSER
-                cDB.ProjectRow("PRTEXT") = strFPTEXT
-                cDB.ProjectRow("PRERR") = Left(strBUG, 20)
-                cDB.ProjectRow("PRRSLT") = CStr(intRESP)
-                cDB.ProjectTable.Rows.Add(cDB.ProjectRow)
+                cDB.ProtocolRow = cDB.ProtocolTable.NewRow()
+                cDB.ProtocolRow("PRDAT") = Format(Now, "yyyyMMdd")
+                cDB.ProtocolRow("PRZEIT") = Format(Now, "HHmmss")
+                cDB.ProtocolRow("PROBJ") = CStr(lngPcOBJNR)
+                cDB.ProtocolRow("PRUSER") = strPcUSER
+                cDB.ProtocolRow("PRTEXT") = strFPTEXT
+                cDB.ProtocolRow("PRERR") = Left(strBUG, 20)
+                cDB.ProtocolRow("PRRSLT") = CStr(intRESP)
+                cDB.ProtocolTable.Rows.Add(cDB.ProtocolRow)
                 If cDB.t42_UPDATE() Then funPROTOKOLL = True
             End If
         Catch ex As Exception
