@@ -229,20 +229,20 @@ Partial Public Class Database
     Public tBUKKST As String
     Public tBUKABTL As String
     '#### Buchung Kopfdaten
-    Public BookingCalendarSerialNumber As Integer
+    Public BookingCalendarShiftNumber As Integer
     ''' <summary>
     ''' The header values below default to 0 when their column is null, so a stored 0 cannot be told
     ''' apart from a missing value.
     ''' </summary>
-    Public BookingCalendarDays As Integer
+    Public BookingCalendarWeekday As Integer
     ''' <summary>
     ''' Daily hours from BKTAZ as a Double, or 0.0 when the column is null.
     ''' </summary>
     Public BookingCalendarDailyHours As Double
     Public tBUKKERNANF As Integer
-    Public BookingCalendarPeriodStart As Integer
+    Public BookingCalendarAccountStart As Integer
     Public tBUKKERNEND As Integer
-    Public BookingCalendarPeriodEnd As Integer
+    Public BookingCalendarAccountEnd As Integer
     Public tBUKSANF As Integer
     Public BookingCalendarTimeStart As Integer
     Public tBUKSEND As Integer
@@ -324,14 +324,14 @@ Partial Public Class Database
                 ' String, so tBUK_FIND returns False with the fields above already updated.
                 tBUKABTL = BookingCalendarRow("BKABTL")
                 If BookingCalendarRow("BKSNR") Is System.DBNull.Value Then
-                    BookingCalendarSerialNumber = 0
+                    BookingCalendarShiftNumber = 0
                 Else
-                    BookingCalendarSerialNumber = BookingCalendarRow("BKSNR")
+                    BookingCalendarShiftNumber = BookingCalendarRow("BKSNR")
                 End If
                 If BookingCalendarRow("BKZTAG") Is System.DBNull.Value Then
-                    BookingCalendarDays = 0
+                    BookingCalendarWeekday = 0
                 Else
-                    BookingCalendarDays = BookingCalendarRow("BKZTAG")
+                    BookingCalendarWeekday = BookingCalendarRow("BKZTAG")
                 End If
                 If BookingCalendarRow("BKTAZ") Is System.DBNull.Value Then
                     BookingCalendarDailyHours = 0.0
@@ -345,9 +345,9 @@ Partial Public Class Database
                     tBUKKERNANF = BookingCalendarRow("BKKERNANF")
                 End If
                 If BookingCalendarRow("BKZAANF") Is System.DBNull.Value Then
-                    BookingCalendarPeriodStart = 0
+                    BookingCalendarAccountStart = 0
                 Else
-                    BookingCalendarPeriodStart = BookingCalendarRow("BKZAANF")
+                    BookingCalendarAccountStart = BookingCalendarRow("BKZAANF")
                 End If
                 If BookingCalendarRow("BKKERNEND") Is System.DBNull.Value Then
                     tBUKKERNEND = 0
@@ -355,9 +355,9 @@ Partial Public Class Database
                     tBUKKERNEND = BookingCalendarRow("BKKERNEND")
                 End If
                 If BookingCalendarRow("BKZAEND") Is System.DBNull.Value Then
-                    BookingCalendarPeriodEnd = 0
+                    BookingCalendarAccountEnd = 0
                 Else
-                    BookingCalendarPeriodEnd = BookingCalendarRow("BKZAEND")
+                    BookingCalendarAccountEnd = BookingCalendarRow("BKZAEND")
                 End If
 
                 If BookingCalendarRow("BKSANF") Is System.DBNull.Value Then

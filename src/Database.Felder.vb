@@ -146,7 +146,7 @@ Partial Public Class Database
     Public BookingKey As Long           'Key
     Public BookingCostCenter As String        'Kostenstelle
     Public tBKAUFTRAG As String     'Auftrag
-    Public BookingSerialNumber As Integer        'Schichtnr.
+    Public BookingShiftNumber As Integer        'Schichtnr.
     ''' <summary>
     ''' BookingWeeklyHours is a Double, so it holds fractional values such as 38.5. Copying it into
     ''' an Integer rounds half to even, so 38.5 becomes 38 and 39.5 becomes 40.
@@ -154,7 +154,7 @@ Partial Public Class Database
     Public BookingWeeklyHours As Double        'Wo.Anz.
     Public tBKKERNANF As Integer    'Kern von
     Public tBKKERNEND As Integer    'Kern bis
-    Public BookingStart As Integer       'Schicht von
+    Public BookingShiftStart As Integer       'Schicht von
     Public tBKSEND As Integer       'Schicht bis
     Public tBKKARANF As Integer       'Schicht von
     Public tBKKAREND As Integer       'Schicht bis
@@ -221,7 +221,7 @@ Partial Public Class Database
     Public WorkPlanNumber As String          'Routen-Nr.
     Public tLPAKTIV As Boolean      'Aktiv
     Public tLPNACH As String        'Nachf.Station
-    Public WorkPlanFirstName As String         'Vorg.Station
+    Public WorkPlanPreviousStation As String         'Vorg.Station
     ''' <summary>
     ''' tLPURLTAGE and tLPURLREST are Double and keep fractional values such as 12.5. tLPURLANF is
     ''' Long.
@@ -359,16 +359,16 @@ Partial Public Class Database
     ''' These day counts are Integer, while the leave and sickness counts below are Double. Copying
     ''' a Double count into them rounds half to even, so 2.5 becomes 2 and 3.5 becomes 4.
     ''' </summary>
-    Public MonthlyTotalTotalDays As Integer
-    Public MonthlyTotalStandardDays As Integer
-    Public MonthlyTotalAccountDays As Integer
+    Public MonthlyTotalActualTime As Integer
+    Public MonthlyTotalTargetTime As Integer
+    Public MonthlyTotalAccountBalance As Integer
     ''' <summary>
     ''' The Double day fields keep fractional counts such as 0.5 or 2.5 without rounding.
     ''' </summary>
     Public MonthlyTotalLeaveDays As Double
     Public tMTSOUTG As Double
     Public MonthlyTotalSickDays As Double
-    Public MonthlyTotalContinuingDays As Double
+    Public MonthlyTotalTrainingDays As Double
     Public MonthlyTotalChildSickDays As Double
 
     '****************************************************************************
@@ -611,12 +611,12 @@ Partial Public Class Database
     Public tMOMONAT As Integer      'Monat
     Public tMOBEMERK As String      'Bemerkung
     ''' <summary>
-    ''' tMOGESAZ, tMOSTDAZ and MonthlySummaryAccountDays are Integer, while the leave and sickness
+    ''' tMOGESAZ, tMOSTDAZ and MonthlySummaryAccountBalance are Integer, while the leave and sickness
     ''' fields after them are Double. This mirrors the Integer and Double split of the MT fields.
     ''' </summary>
     Public tMOGESAZ As Integer      'Ges. Ist
     Public tMOSTDAZ As Integer      'Ges. Soll
-    Public MonthlySummaryAccountDays As Integer      'Konto-Saldo
+    Public MonthlySummaryAccountBalance As Integer      'Konto-Saldo
     Public tMOURLTG As Double       'Urlaub
     Public tMOSOUTG As Double       'S/O
     Public tMOKRATG As Double       'Krank
@@ -643,7 +643,7 @@ Partial Public Class Database
     ''' </summary>
     Public ProfilePersonNumber As Long          'N-Periode
     Public ProfileStandardCalendar As Integer     'Wochenstd.kalk.
-    Public ProfileBusinessNumber As Long
+    Public ProfileBookingNumber As Long
     Public tPFINTVAL As Integer     'Intervall
     Public tPFLIZENZ As String      'Lizenz
     ''' <summary>

@@ -351,7 +351,7 @@ Partial Public Class Database
                 ' 0.5.
                 tMOGESAZ = CInt(MonthlySummaryRow.Item("MOGESAZ"))
                 tMOSTDAZ = CInt(MonthlySummaryRow.Item("MOSTDAZ"))
-                MonthlySummaryAccountDays = CInt(MonthlySummaryRow.Item("MOKTOAZ"))
+                MonthlySummaryAccountBalance = CInt(MonthlySummaryRow.Item("MOKTOAZ"))
                 tMOURLTG = CDbl(MonthlySummaryRow.Item("MOURLTG"))
                 tMOSOUTG = CDbl(MonthlySummaryRow.Item("MOSOUTG"))
                 tMOKRATG = CDbl(MonthlySummaryRow.Item("MOKRATG"))
@@ -366,7 +366,7 @@ Partial Public Class Database
                 tMOBEMERK = ""
                 tMOGESAZ = 0
                 tMOSTDAZ = 0
-                MonthlySummaryAccountDays = 0
+                MonthlySummaryAccountBalance = 0
                 tMOURLTG = 0
                 tMOSOUTG = 0
                 tMOKRATG = 0
@@ -488,13 +488,13 @@ Partial Public Class Database
                 End If
                 ' The numeric columns are read without DBNull tests. A null makes the method
                 ' return False after the text fields have already been filled.
-                MonthlyTotalTotalDays = CInt(MonthlyTotalRow.Item("MTGESAZ"))
-                MonthlyTotalStandardDays = CInt(MonthlyTotalRow.Item("MTSTDAZ"))
-                MonthlyTotalAccountDays = CInt(MonthlyTotalRow.Item("MTKTOAZ"))
+                MonthlyTotalActualTime = CInt(MonthlyTotalRow.Item("MTGESAZ"))
+                MonthlyTotalTargetTime = CInt(MonthlyTotalRow.Item("MTSTDAZ"))
+                MonthlyTotalAccountBalance = CInt(MonthlyTotalRow.Item("MTKTOAZ"))
                 MonthlyTotalLeaveDays = CDbl(MonthlyTotalRow.Item("MTURLTG"))
                 tMTSOUTG = CDbl(MonthlyTotalRow.Item("MTSOUTG"))
                 MonthlyTotalSickDays = CDbl(MonthlyTotalRow.Item("MTKRATG"))
-                MonthlyTotalContinuingDays = CDbl(MonthlyTotalRow.Item("MTFORTG"))
+                MonthlyTotalTrainingDays = CDbl(MonthlyTotalRow.Item("MTFORTG"))
                 MonthlyTotalChildSickDays = CDbl(MonthlyTotalRow.Item("MTKIKTG"))
             Else
                 'nicht gefunden: Record ist nicht vorhanden
@@ -507,13 +507,13 @@ Partial Public Class Database
                 MonthlyTotalCostCenter = ""
                 MonthlyTotalCostCenterText = ""
                 tMTBEMERK = ""
-                MonthlyTotalTotalDays = 0
-                MonthlyTotalStandardDays = 0
-                MonthlyTotalAccountDays = 0
+                MonthlyTotalActualTime = 0
+                MonthlyTotalTargetTime = 0
+                MonthlyTotalAccountBalance = 0
                 MonthlyTotalLeaveDays = 0
                 tMTSOUTG = 0
                 MonthlyTotalSickDays = 0
-                MonthlyTotalContinuingDays = 0
+                MonthlyTotalTrainingDays = 0
                 MonthlyTotalChildSickDays = 0
             End If
 

@@ -119,9 +119,9 @@ Partial Public Class Database
 
                 ' A missing business number becomes 1, not 0.
                 If (ProfileRow("PFBUNR") Is System.DBNull.Value) Then
-                    ProfileBusinessNumber = 1
+                    ProfileBookingNumber = 1
                 Else
-                    ProfileBusinessNumber = ProfileRow("PFBUNR")
+                    ProfileBookingNumber = ProfileRow("PFBUNR")
                 End If
 
 
@@ -140,7 +140,7 @@ Partial Public Class Database
 
             Else
                 ' This branch does not touch tPFINTVAL, tPFLIZENZ, tPFEMEIG, the three tPFFREI
-                ' fields, ProfileBusinessNumber, tPFPNTRANS or tPFAUTRANS. When no row is found,
+                ' fields, ProfileBookingNumber, tPFPNTRANS or tPFAUTRANS. When no row is found,
                 ' those keep whatever an earlier call left in them.
                 ProfilePersonNumber = 0
                 ProfileStandardCalendar = 0

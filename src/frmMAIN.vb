@@ -1648,8 +1648,8 @@ Public Class frmMAIN
                                                                                 If .BookingCalendarSequence = 0 Then
                                                                                     If .tPF_FIND = True Then
                                                                                         strBUG = "BU-140-007"
-                                                                                        .BookingCalendarSequence = .ProfileBusinessNumber
-                                                                                        .ProfileRow("PFBUNR") = .ProfileBusinessNumber + 1
+                                                                                        .BookingCalendarSequence = .ProfileBookingNumber
+                                                                                        .ProfileRow("PFBUNR") = .ProfileBookingNumber + 1
                                                                                         .tPF_UPDATE()
                                                                                         '// neue Buchungsdatei anlegen
                                                                                         strBUG = "BU-140-008"

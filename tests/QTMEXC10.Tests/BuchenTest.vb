@@ -17,7 +17,7 @@ Public Class BuchenTest
             Assert.Equal(700, CInt(dtKOPF.Rows(0)("BKKERNANF")))
             Assert.Equal(8.0, CDbl(dtKOPF.Rows(0)("BKTAZ")))
             ' die zweite Zeile findet den Tageskopf der ersten
-            Assert.Equal(1600, cDB.BookingCalendarPeriodEnd)
+            Assert.Equal(1600, cDB.BookingCalendarAccountEnd)
             Assert.Equal(101, CInt(funSQL(strFIL, "SELECT PFBUNR FROM tblParameter").Rows(0)(0)))
             Dim dtPOS As DataTable = funSQL(strFIL, "SELECT BPBULFD, BPZEIT, BPBSKEY, BPGPS FROM tblBuchungenPositionen ORDER BY BPBSKEY")
             Assert.Equal(2, dtPOS.Rows.Count)
