@@ -197,7 +197,7 @@ Partial Public Class Database
     Public BookingPositionBookingSequence As Long     'Pers-ID
     Public BookingPositionSequence As Long     'LfdNr.
     ''' <summary>
-    ''' BookingPositionTime and BookingPositionCode are Long, while the comparable clock-in and
+    ''' BookingPositionTime and BookingPositionCode are Long, while the comparable correction and
     ''' punch fields (AttendanceCorrectionTime, tBUPZEIT, tBUPBSKEY) are Integer. Copying them across narrows and
     ''' throws OverflowException above 2,147,483,647.
     ''' </summary>
@@ -243,7 +243,7 @@ Partial Public Class Database
     Public AttendanceCorrectionRow As DataRow
 
     '****************************************************************************
-    '*  AKF-Daten (Arbeitskonto-Felder)                                         *
+    '*  AKF-Daten (Anwesend-Korrektur-Felder)                                        *
     '****************************************************************************
     Public AttendanceCorrectionDetailRow As DataRow
 
@@ -356,7 +356,7 @@ Partial Public Class Database
     Public MonthlyTotalCostCenterText As String
     Public tMTBEMERK As String
     ''' <summary>
-    ''' These day counts are Integer, while the leave and sickness counts below are Double. Copying
+    ''' These working times are Integer, while the leave and sickness counts below are Double. Copying
     ''' a Double count into them rounds half to even, so 2.5 becomes 2 and 3.5 becomes 4.
     ''' </summary>
     Public MonthlyTotalActualTime As Integer
@@ -382,7 +382,7 @@ Partial Public Class Database
     Public tTPTYP As String      'Typ
 
     '****************************************************************************
-    '*  PM-Daten (Personal-Merker)                              *
+    '*  PM-Daten (Protokoll Monatsabschluss)                         *
     '****************************************************************************
     Public MonthlySummaryLogRow As DataRow
 
@@ -424,11 +424,11 @@ Partial Public Class Database
     Public DepartmentDescription As String
 
     '****************************************************************************
-    '*  AC-Daten (Auftrag-Code)                                                    *
+    '*  AC-Daten (Zugriffskontrolle)                                                 *
     '****************************************************************************
 
     '****************************************************************************
-    '*  ACF-Daten (Codes je Auftrag)                                            *
+    '*  ACF-Daten (Zugriffskontrolle-Felder)                                          *
     '****************************************************************************
     Public AccessControlDetailRow As DataRow
 
@@ -552,11 +552,11 @@ Partial Public Class Database
     Public tFTSTORT As String        'Standort
 
     '****************************************************************************
-    '*  KW-Daten (Kostenwerte)
+    '*  KW-Daten (Kennwort)
     '****************************************************************************
 
     '****************************************************************************
-    '*  KWF-Daten (Kostenwerte-Felder)                               *
+    '*  KWF-Daten (Kennwort-Felder)                              *
     '****************************************************************************
     Public PasswordDetailRow As DataRow
 
@@ -750,12 +750,12 @@ Partial Public Class Database
     Public tPNAENDDAT As Date     'Änderungsdatum
     Public PersonChangedUser As String   'Änderungsbediener
     '****************************************************************************
-    '*  PK-Daten (Personal-Kontakt)
+    '*  PK-Daten (Personal-Kalender)
     '****************************************************************************
     Public PersonnelCalendarRow As DataRow
 
     '****************************************************************************
-    '*  PKF-Kontakt-Felder
+    '*  PKF-Kalender-Felder
     '****************************************************************************
     Public PersonnelCalendarDetailRow As DataRow
 
@@ -769,22 +769,22 @@ Partial Public Class Database
     Public tPKBEMERK As String   'Bemerkung
 
     '****************************************************************************
-    '*  PR-Daten (Pausentypen)
+    '*  PR-Daten (Protokoll)
     '****************************************************************************
     Public ProtocolRow As DataRow
 
     '****************************************************************************
-    '*  SO-Daten (Sonderart)                                   *
+    '*  SO-Daten (Standort)                                 *
     '****************************************************************************
 
     '** Tabellenfelder **
 
     '****************************************************************************
-    '*  SU-Daten (Sonderzuschläge)
+    '*  SU-Daten (Stempeluhren)
     '****************************************************************************
 
     '****************************************************************************
-    '*  SUF-Daten (Sonderzuschlag-Felder)
+    '*  SUF-Daten (Stempeluhr-Felder)
     '****************************************************************************
     Public TimeClockDetailRow As DataRow
 
