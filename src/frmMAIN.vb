@@ -1845,7 +1845,7 @@ Public Class frmMAIN
                                         strBUG = "BU-430-17"
                                         .LeaveRequestRow("UABISTYP") = CByte(strSPL(6))
                                         strBUG = "BU-430-18"
-                                        .LeaveRequestRow("UABEMERK") = strSPL(7).ToString
+                                        .LeaveRequestRow("UABEMERK") = strSPL(7)
                                         strBUG = "BU-430-19"
                                         .LeaveRequestRow("UAURLTYP") = CByte(strSPL(8))
                                         strBUG = "BU-430-20"
