@@ -134,8 +134,8 @@ Partial Public Class Database
             ' The text joins the exception message, the last 50 characters of the stack trace and
             ' the exception source, separated by line feeds. Strings.Right returns the whole trace
             ' when it is shorter than 50 characters.
-            strPcERRMES = "QTMEXC10/Fehler beim Öffnen tblParameter: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Fehler beim Öffnen tblParameter: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "Bitte Fehler notieren!")
         End Try
@@ -154,8 +154,8 @@ Partial Public Class Database
             tPA_CLOSE = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error tblParameter_CLOSE: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error tblParameter_CLOSE: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tPA_CLOSE = False
@@ -195,8 +195,8 @@ Partial Public Class Database
             tPA_UPDATE = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error tblParameter_UPDATE: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error tblParameter_UPDATE: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tPA_UPDATE = False
@@ -220,8 +220,8 @@ Partial Public Class Database
             tMA_OPEN = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error tblMandant_OPEN: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error tblMandant_OPEN: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tMA_OPEN = False
@@ -238,8 +238,8 @@ Partial Public Class Database
             tMA_FIND = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error tblMandant_FIND: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error tblMandant_FIND: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tMA_FIND = False
@@ -277,8 +277,8 @@ Partial Public Class Database
             tMA_UPDATE = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error tblMandant_UPDATE: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error tblMandant_UPDATE: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tMA_UPDATE = False
@@ -293,8 +293,8 @@ Partial Public Class Database
             tMA_CLOSE = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error tblMandant_CLOSE: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error tblMandant_CLOSE: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tMA_CLOSE = False
@@ -321,8 +321,8 @@ Partial Public Class Database
             tMO_OPEN = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error tblMonatsabschluss_OPEN: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error tblMonatsabschluss_OPEN: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tMO_OPEN = False
@@ -379,8 +379,8 @@ Partial Public Class Database
             tMO_FIND = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error tblMonatsabschluss_FIND: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 51) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error tblMonatsabschluss_FIND: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 51) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tMO_FIND = False
@@ -397,8 +397,8 @@ Partial Public Class Database
             tMO_CLOSE = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error tblMonatsabschluss_CLOSE: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error tblMonatsabschluss_CLOSE: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tMO_CLOSE = False
@@ -416,8 +416,8 @@ Partial Public Class Database
             tMO_UPDATE = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error tblMonatsabschluss_UPDATE: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error tblMonatsabschluss_UPDATE: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tMO_UPDATE = False
@@ -442,8 +442,8 @@ Partial Public Class Database
             tMT_OPEN = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error ttmpMonatsabschluss_OPEN: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error ttmpMonatsabschluss_OPEN: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tMT_OPEN = False
@@ -522,8 +522,8 @@ Partial Public Class Database
             tMT_FIND = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error tblMonatsabschluss_FIND: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 51) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error tblMonatsabschluss_FIND: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 51) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tMT_FIND = False
@@ -539,8 +539,8 @@ Partial Public Class Database
             tMT_CLOSE = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error ttmpMonatsabschluss_CLOSE: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error ttmpMonatsabschluss_CLOSE: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tMT_CLOSE = False
@@ -572,8 +572,8 @@ Partial Public Class Database
             tMT_UPDATE = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error ttmpMonatsabschluss_UPDATE: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error ttmpMonatsabschluss_UPDATE: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tMT_UPDATE = False
@@ -601,8 +601,8 @@ Partial Public Class Database
             t42_OPEN = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error tblProtokoll_OPEN: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error tblProtokoll_OPEN: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             t42_OPEN = False
@@ -617,8 +617,8 @@ Partial Public Class Database
             t42_UPDATE = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error tblProtokoll_UPDATE: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error tblProtokoll_UPDATE: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             t42_UPDATE = False
@@ -655,8 +655,8 @@ Partial Public Class Database
             tAC_OPEN = True
             Exit Function
         Catch ex As Exception
-            strPcERRMES = "QTMEXC10/Error tblAccessControl_OPEN: " & ex.Message & Chr(10) & _
-            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & Chr(10) & _
+            strPcERRMES = "QTMEXC10/Error tblAccessControl_OPEN: " & ex.Message & vbLf & _
+            "Reason: " & Microsoft.VisualBasic.Right(ex.StackTrace, 50) & vbLf & _
             "Source: " & ex.Source
             MessageBox.Show(strPcERRMES, "QT EXCHANGE", MessageBoxButtons.OK, MessageBoxIcon.Error)
             tAC_OPEN = False
