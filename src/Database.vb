@@ -617,8 +617,9 @@ Partial Public Class Database
     End Function
 
     ''' <summary>
-    ''' Loads into OrderDetailTable what the query in strPcSQL selects, through FileConnection. The caller must
-    ''' set strPcSQL before calling. The result has no primary key because AddWithKey is not set
+    ''' Loads into OrderDetailTable what the query in strPcSQL selects, through FileConnection, with
+    ''' the profile's company and location (strPcMANR, strPcSTORT) as its two '?' values. The caller
+    ''' must set strPcSQL before calling. The result has no primary key because AddWithKey is not set
     ''' here.
     ''' </summary>
     Function tAU_OPEN_SQL() As Boolean
@@ -626,11 +627,7 @@ Partial Public Class Database
         Try
             ' Clearing first makes each call show only the latest result.
             OrderDetailTable.Clear()
-            With OrderDetailCommand
-                .Connection = FileConnection
-                .CommandText = strPcSQL
-                .CommandType = CommandType.Text
-            End With
+            OrderDetailCommand = CRECOMM(strPcSQL, strPcMANR, strPcSTORT)
             With OrderDetailAdapter
                 .SelectCommand = OrderDetailCommand
             End With

@@ -1118,6 +1118,7 @@ Public Class frmMAIN
                             strPcSQL = "Select tblStempeluhr.SUMANR, tblStempeluhr.SUSTORT, tblStempeluhr.SUNR, tblAuftrag.AUNR, tblAuftrag.AUBEZ, tblStempeluhr.SUTRANSTYP "
                             strPcSQL = strPcSQL & "From tblAuftrag INNER JOIN tblStempeluhr On (tblAuftrag.AUSTORT = tblStempeluhr.SUSTORT) And "
                             strPcSQL = strPcSQL & "(tblAuftrag.AUMANR = tblStempeluhr.SUMANR) "
+                            strPcSQL = strPcSQL & "WHERE (((tblAuftrag.AUMANR)=?) AND ((tblAuftrag.AUSTORT)=?)) "
                             strPcSQL = strPcSQL & "ORDER BY tblStempeluhr.SUMANR, tblStempeluhr.SUSTORT, tblStempeluhr.SUNR;"
                             strBUG = "AUS-129"
                             If .tAU_OPEN_SQL = True Then

@@ -115,17 +115,28 @@ Public Class BuchenTest
         subAUFBAU()
         subSTAMMDATEN(strNETZ)
         subPERSON("P1", "Mueller", "Anna")
-        Dim strNETZ2 As String = Path.Combine(strDATEN, "NETZ2")
-        Directory.CreateDirectory(strNETZ2)
-        funSQL(strFIL, "INSERT INTO tblParameter (PFMANR, PFSTORT, PFBUNR, PFPENR, PFEXPATH) VALUES ('2', '1', 500, 0, ?)", strNETZ2)
-        funSQL(strFIL, "INSERT INTO tblStempeluhr (SUNR, SUMANR, SUSTORT, SUDEAKTIV, SUTRANSTYP) VALUES ('U2', '2', '1', 0, 1)")
+        ' zweites Profil: Mandant 2 über FTP (127.0.0.1:2121, von .ci/run gestartet) mit der Typ-2-Uhr U2
+        Dim strFTP As String = "/tmp/QTMEXC10_FTP"
+        For Each strORDNER As String In {"QTOUT", "QTIN"}
+            If Directory.Exists(Path.Combine(strFTP, strORDNER)) Then Directory.Delete(Path.Combine(strFTP, strORDNER), True)
+            Directory.CreateDirectory(Path.Combine(strFTP, strORDNER))
+        Next
+        funSQL(strFIL, "INSERT INTO tblParameter (PFMANR, PFSTORT, PFBUNR, PFPENR, PFFTPADR, PFFTPUSR, PFFTPPWD, PFFTPSTO) VALUES ('2', '1', 500, 0, '127.0.0.1:2121', 'qtm', 'geheim', '')")
+        funSQL(strFIL, "INSERT INTO tblStempeluhr (SUNR, SUMANR, SUSTORT, SUDEAKTIV, SUTRANSTYP) VALUES ('U2', '2', '1', 0, 2)")
         funSQL(strFIL, "INSERT INTO tblPersonal (PNMANR, PNSTORT, PNNR, PNID, PNAKTIV, PNNACH) VALUES ('2', '1', 'Q1', 2, 1, 'Weber')")
+        For Each strMANR As String In {"1", "2"}
+            funSQL(strFIL, "INSERT INTO tblAuftrag (AUMANR, AUSTORT, AUNR, AUBEZ) VALUES (?, '1', ?, 'Montage')", strMANR, "A" & strMANR)
+            funSQL(strFIL, "INSERT INTO tblUrlaubsantrag (UAMANR, UASTORT, UAPNNR, UASTATUS, UAVONDAT, UAVONTYP, UABISDAT, UABISTYP, UAURLTYP) VALUES (?, '1', 'P1', 1, ?, 1, ?, 1, 1)", strMANR, #2/1/2027#, #2/5/2027#)
+        Next
         funUHRDATEI(strIMPORT, "U2_261214_0815.BUC", "Q1|1100|0815|a|")
         Dim frm As frmMAIN = funSTART()
         Try
             Dim strTAG As String = Format(Today, "yyMMdd")
-            Assert.Equal({"U1_" & strTAG & ".ADR"}, Directory.GetFiles(strNETZ, "*.ADR").Select(Function(f) Path.GetFileName(f)).ToArray)
-            Assert.Equal({"U2_" & strTAG & ".ADR"}, Directory.GetFiles(strNETZ2, "*.ADR").Select(Function(f) Path.GetFileName(f)).ToArray)
+            For Each objZIEL As Object() In {New Object() {strNETZ, "U1", "A1"}, New Object() {Path.Combine(strFTP, "QTIN"), "U2", "A2"}}
+                Dim strDATEIEN() As String = Directory.GetFiles(CStr(objZIEL(0))).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray
+                Assert.Equal({".ADR", ".AUF", ".UAS"}.Select(Function(e) objZIEL(1) & "_" & strTAG & e).ToArray, strDATEIEN)
+                Assert.Equal({objZIEL(2) & "|Montage|"}, funZEILEN(Path.Combine(CStr(objZIEL(0)), objZIEL(1) & "_" & strTAG & ".AUF")))
+            Next
         Finally
             subENDE(frm)
         End Try
