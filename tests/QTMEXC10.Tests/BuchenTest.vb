@@ -116,11 +116,7 @@ Public Class BuchenTest
         subSTAMMDATEN(strNETZ)
         subPERSON("P1", "Mueller", "Anna")
         ' zweites Profil: Mandant 2 über FTP (127.0.0.1:2121, von .ci/run gestartet) mit der Typ-2-Uhr U2
-        Dim strFTP As String = "/tmp/QTMEXC10_FTP"
-        For Each strORDNER As String In {"QTOUT", "QTIN"}
-            If Directory.Exists(Path.Combine(strFTP, strORDNER)) Then Directory.Delete(Path.Combine(strFTP, strORDNER), True)
-            Directory.CreateDirectory(Path.Combine(strFTP, strORDNER))
-        Next
+        subSERVERORDNER(strFTP)
         funSQL(strFIL, "INSERT INTO tblParameter (PFMANR, PFSTORT, PFBUNR, PFPENR, PFFTPADR, PFFTPUSR, PFFTPPWD, PFFTPSTO) VALUES ('2', '1', 500, 0, '127.0.0.1:2121', 'qtm', 'geheim', '')")
         funSQL(strFIL, "INSERT INTO tblStempeluhr (SUNR, SUMANR, SUSTORT, SUDEAKTIV, SUTRANSTYP) VALUES ('U2', '2', '1', 0, 2)")
         funSQL(strFIL, "INSERT INTO tblPersonal (PNMANR, PNSTORT, PNNR, PNID, PNAKTIV, PNNACH) VALUES ('2', '1', 'Q1', 2, 1, 'Weber')")

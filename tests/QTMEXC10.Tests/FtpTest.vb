@@ -2,17 +2,12 @@
 <Collection("Programm")>
 Public Class FtpTest
 
-    Private ReadOnly strFTP As String = "/tmp/QTMEXC10_FTP"
-
     Private Sub subFTPPROFIL(intTRANSTYP As Integer)
         subAUFBAU()
         subSTAMMDATEN(intTRANSTYP:=intTRANSTYP)
         funSQL(strFIL, "UPDATE tblParameter SET PFFTPADR = '127.0.0.1:2121', PFFTPUSR = 'qtm', PFFTPPWD = 'geheim', PFFTPSTO = '', PFSFTP = 0")
         subPERSON("P1", "Mueller", "Anna")
-        For Each strORDNER As String In {"QTOUT", "QTIN"}
-            If Directory.Exists(Path.Combine(strFTP, strORDNER)) Then Directory.Delete(Path.Combine(strFTP, strORDNER), True)
-            Directory.CreateDirectory(Path.Combine(strFTP, strORDNER))
-        Next
+        subSERVERORDNER(strFTP)
     End Sub
 
     <Fact>

@@ -17,10 +17,7 @@ Public Class SftpTest
         subSTAMMDATEN(intTRANSTYP:=intTRANSTYP)
         funSQL(strFIL, "UPDATE tblParameter SET PFFTPADR = '127.0.0.1', PFFTPUSR = 'qtmsftp', PFFTPPWD = 'geheim', PFFTPSTO = ?, PFSFTP = 1, PFFTPFPT = ?", strSFTP, If(bolFINGERABDRUCK, funFINGERABDRUCK(), ""))
         subPERSON("P1", "Mueller", "Anna")
-        For Each strORDNER As String In {"QTOUT", "QTIN"}
-            If Directory.Exists(Path.Combine(strSFTP, strORDNER)) Then Directory.Delete(Path.Combine(strSFTP, strORDNER), True)
-            Directory.CreateDirectory(Path.Combine(strSFTP, strORDNER))
-        Next
+        subSERVERORDNER(strSFTP)
         ' Der SFTP-Benutzer muss in beiden Ordnern schreiben und löschen dürfen
         Process.Start("chmod", "777 " & Path.Combine(strSFTP, "QTOUT") & " " & Path.Combine(strSFTP, "QTIN")).WaitForExit()
     End Sub

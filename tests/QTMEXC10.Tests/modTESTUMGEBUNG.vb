@@ -8,6 +8,8 @@ Public Module modTESTUMGEBUNG
     Public ReadOnly strPROG As String = Application.StartupPath
     Public ReadOnly strDATEN As String = Path.Combine(Path.GetTempPath, "QTMEXC10_TEST")
     Public ReadOnly strNETZ As String = Path.Combine(Path.GetTempPath, "QTMEXC10_NETZ")
+    ' Wurzel des FTP-Testservers (127.0.0.1:2121, von .ci/run gestartet)
+    Public ReadOnly strFTP As String = "/tmp/QTMEXC10_FTP"
 
     Public ReadOnly Property strFIL As String
         Get
@@ -61,6 +63,14 @@ Public Module modTESTUMGEBUNG
             End Using
         End Using
     End Function
+
+    ' Leert die Ordner QTOUT und QTIN eines Testservers
+    Public Sub subSERVERORDNER(strWURZEL As String)
+        For Each strORDNER As String In {"QTOUT", "QTIN"}
+            If Directory.Exists(Path.Combine(strWURZEL, strORDNER)) Then Directory.Delete(Path.Combine(strWURZEL, strORDNER), True)
+            Directory.CreateDirectory(Path.Combine(strWURZEL, strORDNER))
+        Next
+    End Sub
 
     Public Function funPROTOKOLL() As String
         Return File.ReadAllText(Path.Combine(strPROG, "PROT_EXCHANGE.TXT"))
